@@ -1,0 +1,59 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cMenu_Search_ExploreSource As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuRealTime_ExploreThisSource As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnSearch_ShowSQL As System.Windows.Forms.Button
+    Friend WithEvents txtExplorerTreeSearch As System.Windows.Forms.TextBox
+    Friend WithEvents lbltxtQuickSeatch As System.Windows.Forms.Label
+    Friend WithEvents btnExplorerQuickSearch As System.Windows.Forms.Button
+    Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
+    Friend WithEvents mnuSearchThisSource_RT As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DefaultColorToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RandomColorToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents btnServerInfoResync As System.Windows.Forms.Button
+    Friend WithEvents lblVersionInfo2 As System.Windows.Forms.Label
+    Friend WithEvents mnuSuppressMessagesFromSelectedSourceToolStripMenuItem_RT As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents btnLoadFromRepository As DLAlphaButton
+    Friend WithEvents wbHtmlHelp As System.Windows.Forms.WebBrowser
+    Friend WithEvents btnHelpMe As DLAlphaButton
+    Friend WithEvents btnInstallDbExtension As DLAlphaButton
+    Friend WithEvents btnVerifyConnection As DLAlphaButton
+    Friend WithEvents bgBetaChecker As System.ComponentModel.BackgroundWorker
+    Friend WithEvents pbUpgrade1 As System.Windows.Forms.Panel
+    Friend WithEvents btnUpgrade As System.Windows.Forms.Button
+    Friend WithEvents lblNewVersionAvailable As System.Windows.Forms.Label
+    Friend WithEvents pUpgradeProgress As System.Windows.Forms.Panel
+    Friend WithEvents lblDownloading As System.Windows.Forms.Label
+    Friend WithEvents pbUpgrade As System.Windows.Forms.ProgressBar
+    Friend WithEvents BackgroundWorker1 As System.ComponentModel.BackgroundWorker
+    Friend WithEvents lblLatestVersionRunning As System.Windows.Forms.Label
+    Friend WithEvents lnkHomepage As System.Windows.Forms.LinkLabel
+    Friend WithEvents imgLatestVersionOk As System.Windows.Forms.PictureBox
+    Friend WithEvents GroupBoxServerInfo As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_Title_Error As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_Title_Warning As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_Title_Info As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_1_Debug As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_1_Error As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_1_Warning As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_1_Info As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_Total_Error As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_Total_Warning As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_Total_Info As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_Total_Debug As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_12_Error As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_12_Warning As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_12_Info As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_12_Debug As System.Windows.Forms.Label
+    Friend WithEvents lblServerStats_Title_Debug As System.Windows.Forms.Label
+    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
+    Friend WithEvents TimerServerInfo As System.Windows.Forms.Timer
+
+End Class
