@@ -28,6 +28,20 @@ Namespace GalteZa
     End Property
     Private _Server_Address As String
     ''' <summary>
+    ''' The TCP port of the server; 0 means the driver's default port.
+    ''' </summary>
+    Public Property Server_Port As Integer
+        Get
+            Return _Server_Port
+        End Get
+        Set(value As Integer)
+            _Server_Port = value
+            IsDirty = True
+        End Set
+    End Property
+    Private _Server_Port As Integer
+
+    ''' <summary>
     ''' Describes the type of server we are connecting to; means math is done for you if not set manually after setting Server Type - only affects display when using control.
     ''' </summary>
     Public Property Server_Type As Server_Type_Enum
@@ -56,6 +70,9 @@ Namespace GalteZa
       Server_Type_Oracle = 4
       Server_Type_MongoDB = 22
       Server_Type_NuoDB = 33
+      MSSQL = 1
+      MySQL = 2
+      PostgreSQL = 3
     End Enum
     Private _Server_Type As Server_Type_Enum
     ''' <summary>
@@ -64,7 +81,10 @@ Namespace GalteZa
     Public Enum Authentication_Type_Enum As Integer
       Authentication_Type_Windows = 1
       Authentication_Type_SQL = 2
+      Trusted = 1
+      SQL_Authentication = 2
     End Enum
+
     Public Enum Server_Protocol_Enum As Integer
       'See https://msdn.microsoft.com/en-us/library/ms131122.aspx for different definitions
       adProtocolDefault = 0

@@ -234,6 +234,32 @@ Namespace GalteZa
 
         End Function
 
+        ''' <summary>
+        ''' Runs a script file batch by batch: lines equal to an entry of skipLines are dropped, and
+        ''' the text is split on batchDelimiter, with CRLF and LF line ends alike. Without
+        ''' ignoreErrors the first failing batch stops the run and False is returned.
+        ''' </summary>
+        Public Function ExecuteCommandFromFile(ByVal fileName As String, ByVal batchDelimiter As String, ByVal ignoreErrors As Boolean, ByVal skipLines() As String) As Boolean
+            Dim SQLText As String = File.ReadAllText(fileName).Replace(vbCr, "")
+            If skipLines IsNot Nothing Then
+                SQLText = String.Join(vbLf, SQLText.Split(vbLf).Where(Function(l) Not skipLines.Contains(l.Trim)))
+            End If
+
+            Dim res() As String = Split(SQLText, batchDelimiter.Replace(vbCr, ""))
+            Dim bResult As Boolean = True
+            Dim vStep As Integer = 1
+            For Each qry As String In res
+                If Trim(Replace(qry, vbLf, "")) <> "" Then
+                    bResult = bResult And ExecuteCommand(qry, ignoreErrors)
+                    RaiseEvent SQLExecutionProgress(vStep, res.Length, CInt(vStep * 100 / res.Length))
+                    If Not bResult And Not ignoreErrors Then Return False
+                End If
+                vStep += 1
+            Next
+            Return bResult
+        End Function
+
+
 #End Region
 
 #Region "Execute Command"
@@ -587,7 +613,7 @@ Namespace GalteZa
 
         End Function
 
-        Public Structure StructSQLDataType
+        Partial Public Structure StructSQLDataType
             ReadOnly Property FullDataType As String
                 Get
                     If DataType = "" Then Return ""
@@ -600,8 +626,6 @@ Namespace GalteZa
                 End Get
             End Property
 
-            Dim DataType As String
-            Dim DataLength As Integer
         End Structure
 
 

@@ -14,7 +14,6 @@ Partial Public Class SqlLib
     Public Delegate Sub CancelRequestAcceptedEventHandler(ByVal FunctionName As String, ByVal CancelMessage As String)
     Public Delegate Sub SQLExecutionProgressEventHandler(Item As Integer, OutOfItem As Integer, percent As Integer)
     Public Delegate Sub BulkCopyProgressChangedEventHandler(TableName As String, RowsCopied As Long, TotalRows As Long)
-    Public Delegate Sub ConnectionStatusChangedEventHandler(ByVal cs As Connection_Status_Enum)
     Public Enum SQLServerEdition_Enum
         ''' <summary>
         ''' NotChecked (-1) separates "not queried yet" from Unknown (0).
@@ -96,7 +95,11 @@ Partial Public Class SqlLib
         Connection_Status_MissingMandatoryValues = 9
         Connection_Status_Cannot_Generate_SSPI = 10
         Connection_Status_Timeout = 11
+        Connected = 3
+        CanConnectAndAuthenticate = 3
+        TestFailure = 12
     End Enum
+
     Public Enum EnumSQLServerConnectionStringProvider
         ProviderDotNet = 0
         ProviderOleDb = 1

@@ -18,9 +18,7 @@ Partial Public Class SqlLib
     Friend DTObjectTypes As DataTable
 
     Private ThreadCollection As List(Of Thread)
-    Private _LastException As Exception
 
-    Private Shared Config As SQLLibConfig
 
 
 #End Region

@@ -101,6 +101,9 @@ Namespace GalteZa
             Version_Oracle_10g = 310
             Version_Oracle_11g = 311
             Version_Oracle_12g = 312
+            SQLServerVersion_2005 = 9
+            SQLServerVersion_2008orHigher = 10
+
 
 
         End Enum
@@ -133,7 +136,7 @@ Namespace GalteZa
         ''' Specially targeted to UC Query and permits knowing datatype and datalength 
         ''' fora given parameter that has to be passed to sp procedures
         ''' </summary>
-        Public Structure StructSQLDataType
+        Partial Public Structure StructSQLDataType
             Public DataType As String
             Public DataLength As Integer
         End Structure

@@ -15,6 +15,12 @@ Public Class DLLogger
     Private _LogToTableDBSettings As SQLLibConnectionSettings
     Private LogDBObject As SqlLib
 
+    ''' <summary>
+    ''' The lines written while LogType holds LogToScreen (the program's LogInMemory), oldest first,
+    ''' for a debug console to show.
+    ''' </summary>
+    Public ReadOnly Property MemoryLog As New List(Of String)
+
 
     ' FILE SETTINGS
     Dim _logFilename As String
@@ -57,7 +63,27 @@ Public Class DLLogger
         LogSeverity_Information = 2
         LogSeverity_Verbose = 1
         LogSeverity_Custom = 5
+        LogSeverity_Critical = 4
+        Critical = 4
+        [Error] = 4
+        Warning = 3
+        Info = 2
+        Success = 2
+        Highlight = 5
+        Debug = 1
+        Verbose = 1
     End Enum
+
+    ''' <summary>
+    ''' The program's names for the log targets: each is the LogDataType_Enum bit it stands for,
+    ''' so a sum of them can be assigned to LogType.
+    ''' </summary>
+    Public Enum LogType_Enum
+        LogToFile = 1
+        LogInMemory = 4
+        LogInDebugOutput = 16
+    End Enum
+
 
     Public Enum LogDataType_Enum
         LogNULL = 0
@@ -248,8 +274,8 @@ Public Class DLLogger
                 Dim _filename As String = logFilename
                 ' A bare name is resolved against the startup folder and stored back, so
                 ' logFileSizeK and RecycleLog see the full path.
-                If _filename.Contains("\") = False Then
-                    _filename = Application.StartupPath + "\" + _filename
+                If _filename.Contains(IO.Path.DirectorySeparatorChar) = False Then
+                    _filename = IO.Path.Combine(Application.StartupPath, _filename)
                     logFilename = _filename
                 End If
 
@@ -304,7 +330,14 @@ Public Class DLLogger
                 End Try
             End If
 
+            If (LogType And LogDataType_Enum.LogToScreen) > 0 Then
+                SyncLock MemoryLog
+                    MemoryLog.Add(Now.ToString + " [" + CStr(Severity) + "] " + sText)
+                End SyncLock
+            End If
+
             'RAISE EVENT FIRST
+
             Try
                 ' Handler exceptions are caught here, so a failing subscriber cannot stop the
                 ' list-view event.

@@ -12,26 +12,18 @@ Partial Public Class SqlLib
     ''' </summary>
     Private Shared Config As New SQLLibConfig
 
-    Public Event BulkCopyProgressChanged(iBaseTable As String, iRowCount As Long, iTotal As Long)
     Public Event ConnectionStatusChanged(iStatus As Connection_Status_Enum)
-    Public Event SQLExecutionProgress(iProgress As clsSqlExecProgressEventArgs)
-    Public Event CancelRequestAccepted(function_name As String, sText As String)
 
-    Friend DTObjectTypes As DataTable
 
     Private _async_cache_sqlconn As SqlClient.SqlConnection
     Private _async_cache_odbcConn As Odbc.OdbcConnection
     Private _async_cache_oledbConn As OleDb.OleDbConnection
-    Private _ConnectionString As String
     Private _LastException As Exception
     Private _CacheConnectionList As Dictionary(Of String, SqlClient.SqlConnection)
     Private _CacheConnections As Boolean
 
-    Private _BulkCopyTotalRows As Long
     Private _ConnectionOpenTime As TimeSpan
 
-    Private _DatabaseObjectsChecksumLast As Long
-    Private dtLastFileStats As DataTable
 
     Private __test_sqlconn As SqlClient.SqlConnection
     ''' <summary>
@@ -301,6 +293,7 @@ Partial Public Class SqlLib
             stConnString = Replace(stConnString, "{DatabaseName}", .Database)
             stConnString = Replace(stConnString, "{Username}", .Username)
             stConnString = Replace(stConnString, "{Password}", .Password)
+            If .Server_Port > 0 Then stConnString &= "Port=" & .Server_Port & ";"
         End With
         Return stConnString
     End Function
@@ -345,6 +338,7 @@ Partial Public Class SqlLib
             stConnString = Replace(stConnString, "{DatabaseName}", .Database)
             stConnString = Replace(stConnString, "{Username}", .Username)
             stConnString = Replace(stConnString, "{Password}", .Password)
+            If .Server_Port > 0 Then stConnString &= "Port=" & .Server_Port & ";"
         End With
         Return stConnString
     End Function
@@ -652,6 +646,15 @@ Partial Public Class SqlLib
             Return Nothing
         End Try
     End Function
+
+    ''' <summary>
+    ''' Thread body of OpenConnectionAsync: OpenConnection leaves the opened connection in the
+    ''' _async_cache_* field of the server type.
+    ''' </summary>
+    Private Sub OpenConnectionAsyncSQLServer()
+        OpenConnection(True)
+    End Sub
+
 
     ''' <summary>
     ''' Only column 0 of each row is read. A Nothing table gives an empty list, and CStr throws on a

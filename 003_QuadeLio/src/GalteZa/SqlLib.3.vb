@@ -220,7 +220,8 @@ Partial Public Class SqlLib
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Protected Friend Function ValidateConnectionStatus() As SqlLib.Connection_Status_Enum
+    Public Function ValidateConnectionStatus() As SqlLib.Connection_Status_Enum
+
 
         'Connection string must be present
         Dim isCheckedOk As Boolean = False
@@ -307,7 +308,8 @@ Partial Public Class SqlLib
                                 ' and the status becomes Offline below.
                                 If Me.Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
                                     'Prova secondo tentativo
-                                    Me.ConnectionString = buildConnectionStringForPostgreSQL(True)
+                                    Me.ConnectionString = buildConnectionStringForPostgreSQL(False)
+
                                     tmpsqlconn_odbc = New OdbcConnection(Me.ConnectionString)
                                     tmpsqlconn_odbc.Open()
                                 End If

@@ -205,6 +205,8 @@ Partial Public Class SqlLib
                         Else
                             cBuilder.DataSource = "admin:" & .Server_Address
                         End If
+                        If .Server_Port > 0 Then cBuilder.DataSource &= "," & .Server_Port
+
                         If .Database <> "" Then
                             cBuilder.InitialCatalog = .Database
                         End If
@@ -302,10 +304,13 @@ Partial Public Class SqlLib
     Public Function OpenDataTable(ByVal SQLText As String, _
                                     Optional ByVal ReturnTableName As String = "", _
                                     Optional QueryTimeOut As Integer = -1, _
-                                    Optional ThrowException As Boolean = False) As DataTable
+                                    Optional ThrowException As Boolean = False, _
+                                    Optional ByVal SqlParameters As Object = Nothing, _
+                                    Optional ByVal Reserved As Boolean = False) As DataTable
 
 
         Const SubName = "OpenDataTable"
+
 
         OpenDataTable = Nothing
 

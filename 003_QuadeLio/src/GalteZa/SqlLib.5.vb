@@ -22,6 +22,9 @@ Partial Public Class SqlLib
     Private __FetchingSQLServerEdition As Boolean = False
     Private ThreadCollection As New List(Of Thread)
     Private _Cache As New SqlLibCache(Me)
+    Private dtLastFileStats As DataTable
+    Public Event SQLExecutionProgress As SQLExecutionProgressEventHandler
+
 
     Public Sub New()
         CancelRequested = False

@@ -16,19 +16,13 @@ Partial Public Class SqlLib
 
     Friend DTObjectTypes As DataTable
     Private _ConnectionString As String
-    Private _TableName As String
     Private _BulkCopyTotalRows As Long
-
-    ''' <summary>
-    ''' The version of SQL Server (MS Server only).
-    ''' </summary>
-    Private _SQLServerVersion As SQLServerVersion_Enum
 
     ''' <summary>
     ''' The database checksum, as it was last read.
     ''' </summary>
     Private _DatabaseObjectsChecksumLast As Long
-    Private Shared Config As SQLLibConfig
+
 
 
 #Region "LargeDataTable"

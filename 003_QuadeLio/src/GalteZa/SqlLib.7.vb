@@ -570,7 +570,7 @@ Partial Public Class SqlLib
 
     Public Delegate Sub CancelRequestAcceptedEventHandler(ByVal FunctionName As String, ByVal CancelMessage As String)
 
-    Public Delegate Sub ConnectionStatusChangedEventHandler(ByVal cs As Connection_Status_Enum)
+
 
     Public Enum Connection_Status_Enum As Integer
         Connection_Status_Init = 0

@@ -1603,12 +1603,19 @@ Public Class DLCommonFunctions
 
     Public Sub DoEvents()
         Try
-            My.Application.DoEvents()
+            Application.DoEvents()
         Catch ex As Exception
             ReportError(ex, "", DLLogger.LogSeverity_Enum.LogSeverity_Error, False, Nothing)
 
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Straight-line distance in pixels between two screen locations.
+    ''' </summary>
+    Public Shared Function LocationDistance(ByVal p1 As Point, ByVal p2 As Point) As Double
+        Return Math.Sqrt((p1.X - p2.X) ^ 2 + (p1.Y - p2.Y) ^ 2)
+    End Function
 
     Public Function inArray(ByVal arr As String(), ByVal phrase As String) As Boolean
         For Each s As String In arr
@@ -1621,7 +1628,7 @@ Public Class DLCommonFunctions
 
     End Function
 
-    Public Function ParseCommandLineArgs(ByVal inputArgument As String) As String
+    Public Function ParseCommandLineArgs(ByVal args() As String, ByVal inputArgument As String) As String
         Try
             Dim RetVal As String
             Dim tmpName As String
@@ -1631,7 +1638,7 @@ Public Class DLCommonFunctions
             ' arguments that start with it. The value starts one character after the name:
             ' "/file:abc" with "/file" gives "abc". The last match wins. Nothing means no match;
             ' "" means a match without a value.
-            For Each tmpName In My.Application.CommandLineArgs
+            For Each tmpName In args
                 If tmpName.ToLower.StartsWith(LCase(inputArgument)) Then
                     If tmpName.Length > inputArgument.Length + 1 Then
                         sVal = tmpName.Remove(0, inputArgument.Length + 1)
@@ -1650,17 +1657,17 @@ Public Class DLCommonFunctions
         End Try
     End Function
 
-    Public Function ParseCommandLineValues(ByVal inputArgument As String, Optional ByVal nameValueSeperator As String = ":") As String
+    Public Function ParseCommandLineValues(ByVal args() As String, ByVal inputArgument As String, Optional ByVal nameValueSeperator As String = ":", Optional ByVal caseSensitive As Boolean = False) As String
         Dim sTmp As String = Nothing
         Dim sVal As String = Nothing
 
-        ' Values of all matching arguments are concatenated. Each argument is lower-cased and
+        ' Values of all matching arguments are concatenated. Unless caseSensitive, each argument is lower-cased and
         ' every occurrence of the name removed. Then Len(nameValueSeperator) leading characters
         ' are dropped, whatever they are: "/Tag:Abc" and "/tag:Def" with "/tag" give "abcdef".
-        For Each tmpName As String In My.Application.CommandLineArgs
+        For Each tmpName As String In args
             If tmpName.ToLower.StartsWith(LCase(inputArgument)) Then
                 If tmpName.Length > inputArgument.Length + 1 Then
-                    sTmp = tmpName.ToLower.Replace(LCase(inputArgument), "")
+                    sTmp = If(caseSensitive, tmpName.Remove(0, inputArgument.Length), tmpName.ToLower.Replace(LCase(inputArgument), ""))
 
                     If sVal Is Nothing Then
                         sVal = ""
