@@ -32,3 +32,68 @@ Public Class SqlLibTests
     End Sub
 
 End Class
+
+Public Class SqlLibScriptTests
+
+    ''' <summary>Writes a script with CRLF line ends, as the shipped scripts may have.</summary>
+    Private Function ScriptFile(ParamArray lines() As String) As String
+        Dim sFile = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(sFile, String.Join(vbCrLf, lines) & vbCrLf)
+        Return sFile
+    End Function
+
+    <Theory, MemberData(NameOf(TestDb.ServerTypes), MemberType:=GetType(TestDb))>
+    Public Sub ExecuteCommandFromFile_RunsEachBatchAndSkipsTheListedLines(serverType As SQLLibConnectionSettings.Server_Type_Enum)
+        Dim db = TestDb.Connect(serverType)
+        Dim sTable = TestDb.UniqueName("t_script")
+        Dim bMySQL = serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL
+        Dim sFile = ScriptFile("DELIMITER GO", "CREATE TABLE " & sTable & " (id INT)", "GO",
+                               "INSERT INTO " & sTable & " VALUES (1)", "GO",
+                               "CREATE VIEW " & sTable & "_v AS SELECT id FROM " & sTable, "GO")
+
+        ' The program's delimiters: LF + GO with "DELIMITER GO" skipped for MySQL, a GO line otherwise.
+        Dim bOK = db.ExecuteCommandFromFile(sFile, If(bMySQL, vbLf & "GO", vbNewLine & "GO" & vbNewLine), False, {"DELIMITER GO"})
+
+        Assert.True(bOK)
+        Assert.True(db.ObjectExists(sTable & "_v"))
+        Assert.Equal(1, CInt(db.ExecuteCommand_GetSingleResult("SELECT COUNT(*) FROM " & sTable & "_v")))
+        db.ExecuteCommand("DROP VIEW " & sTable & "_v")
+        db.ExecuteCommand("DROP TABLE " & sTable)
+    End Sub
+
+    <Theory, MemberData(NameOf(TestDb.ServerTypes), MemberType:=GetType(TestDb))>
+    Public Sub ExecuteCommandFromFile_StopsAtABadBatchWithoutIgnoreErrors(serverType As SQLLibConnectionSettings.Server_Type_Enum)
+        Dim db = TestDb.Connect(serverType)
+        Dim sTable = TestDb.UniqueName("t_bad")
+        Dim sFile = ScriptFile("SELEKT nothing", "GO", "CREATE TABLE " & sTable & " (id INT)", "GO")
+
+        Assert.False(db.ExecuteCommandFromFile(sFile, vbNewLine & "GO" & vbNewLine, False, Nothing))
+        Assert.False(db.ObjectExists(sTable))
+    End Sub
+
+    <Fact>
+    Public Sub Server_Port_ReachesTheConnection()
+        Dim db As New SqlLib(New DLLogger)
+        db.Settings = TestDb.Settings(SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL)
+        db.Settings.Server_Port = 1
+        Assert.NotEqual(SqlLib.Connection_Status_Enum.Connected, db.ValidateConnectionStatus())
+    End Sub
+
+End Class
+
+Public Class DLLoggerTests
+
+    <Fact>
+    Public Sub WriteToLog_WithTheProgramsSetup_WritesTheFileAndTheMemoryLog()
+        Dim sFile = IO.Path.Combine(IO.Path.GetTempPath(), TestDb.UniqueName("log") & ".log")
+        Dim logger As New DLLogger
+        logger.LogType = DLLogger.LogType_Enum.LogInDebugOutput + DLLogger.LogType_Enum.LogInMemory + DLLogger.LogType_Enum.LogToFile
+        logger.logFilename = sFile
+
+        logger.WriteToLog("disk almost full", DLLogger.LogSeverity_Enum.Warning)
+
+        Assert.Contains("[3] disk almost full", IO.File.ReadAllText(sFile))
+        Assert.Contains(logger.MemoryLog, Function(l) l.EndsWith("[3] disk almost full"))
+    End Sub
+
+End Class
