@@ -175,8 +175,9 @@ Namespace GalteZa
             End If
 
             If result_value IsNot Nothing Then
-                result_value.Close()
+                result_value = Nothing
             End If
+
 
             Return result
 
@@ -471,11 +472,6 @@ Namespace GalteZa
             Dim db_query As String = GetSQLStatementByType("sql_GetDataBases")
             Dim res As DataTable = Nothing
 
-            If sortByTableName = True Then
-                ' The ORDER BY is appended before any WHERE added below.
-                db_query = db_query & " ORDER BY name"
-            End If
-
             If bIncludeSystemDB = False Then
                 If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                     ' sid 0x01 is the sa login, so every database owned by sa is dropped, not only
@@ -484,6 +480,12 @@ Namespace GalteZa
                     db_query = db_query + " where sid <> 0x01"
                 End If
             End If
+
+            If sortByTableName = True Then
+                ' The ORDER BY is appended after any WHERE added above.
+                db_query = db_query & " ORDER BY name"
+            End If
+
 
             Try
                 If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
