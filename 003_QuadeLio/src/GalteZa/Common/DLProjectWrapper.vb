@@ -1,7 +1,8 @@
 Imports QuadeLio.GalteZa
 
 Namespace GalteZa.Common
-Public Class DLProjectWrapper
+Partial Public Class DLProjectWrapper
+
 
     Public Property myLogger As DLLogger
 
