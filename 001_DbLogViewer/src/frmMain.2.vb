@@ -70,7 +70,8 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub DefaultColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DefaultColorToolStripMenuItem.Click
+    Private Sub DefaultColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DefaultColorToolStripMenuItem.Click, mnuHighlightSelectedSource.Click
+
         Dim oSelectedItems As ListView.SelectedListViewItemCollection = ListView1.SelectedItems
         Dim CurrentCell As ListViewItem.ListViewSubItem = Nothing
 
@@ -316,7 +317,7 @@ Partial Public Class frmMain
         _ChooseServerFromRepository()
     End Sub
 
-    Private Sub f_RepositoryItemSelected(ItemType As UCRepository.GalteZaRepository.Repository.DLRepositoryCollection.RepositoryType_Enum, ServerDetails As GalteZa.Interfaces.DLGlobalInterfaces.IRepositoryServer, GroupDetails As GalteZa.Interfaces.DLGlobalInterfaces.IRepositoryGroup) Handles fRepository.RepositoryItemSelected
+    Private Sub f_RepositoryItemSelected(ItemType As GalteZa.DLRepositoryCollection.RepositoryType_Enum, ServerDetails As GalteZa.Interfaces.DLGlobalInterfaces.IRepositoryServer, GroupDetails As GalteZa.Interfaces.DLGlobalInterfaces.IRepositoryGroup) Handles fRepository.RepositoryItemSelected
         Dim ConnSettings As GalteZa.SQLLibConnectionSettings = DlsqlAuthDialog1.ConnectionSettings
 
         With ConnSettings

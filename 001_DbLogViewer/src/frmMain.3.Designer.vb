@@ -6,7 +6,7 @@ Partial Class frmMain
     Friend WithEvents DlDebugConsole1 As DLDebugConsole
     Friend WithEvents lnkExploreHistoryModify As LinkLabel
     Friend WithEvents lblExploreHistoryDaysLabel As Label
-    Friend WithEvents ContactLinks1 As QuadeLio
+    Friend WithEvents ContactLinks1 As QuadeLio.ContactLinks
     Friend WithEvents lblBetaExpiredMessage As Label
     Friend WithEvents btnHelpMe_Clone1 As DLAlphaButton
     Friend WithEvents UcServerInfo1 As ucServerInfo

@@ -31,7 +31,7 @@ Partial Class frmMain
     ''' Built at form creation from Application.ProductVersion, also ahead of InitializeComponent,
     ''' so it cannot rely on any control existing yet.
     ''' </summary>
-    Private ver As New DLUpdater(Application.ProductVersion)
+    Private WithEvents ver As New DLUpdater(Application.ProductVersion)
     Private IsUpgradeAvailable As Boolean = False
     Private bIsRefreshing_LogData As Boolean = False
     Private bIsRefreshing_Tree As Boolean = False

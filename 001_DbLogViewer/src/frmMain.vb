@@ -6,7 +6,6 @@ Imports UCRepository
 Partial Public Class frmMain
     Inherits Form
 
-    Private WithEvents ver As GalteZa.DLUpdater
 #Region "Variables"
     Private LogLastID As Integer
     Private formOriginalIcon As Icon
@@ -105,9 +104,9 @@ Partial Public Class frmMain
             sSQLQuery = Replace(sSQLQuery, "%2", Replace(SourceName, "'", "''"))
             sSQLQuery = Replace(sSQLQuery, "%3", My.Settings.SQLTopDefault)
 
-            My.Application.DoEvents()
+            Application.DoEvents()
             oResult = SqlConn.OpenDataTable(sSQLQuery, "", -1, False, Nothing, False)
-            My.Application.DoEvents()
+            Application.DoEvents()
         Catch ex As Exception
             'OTHER ERROR
         End Try

@@ -148,6 +148,8 @@ Module mdlMain
                 .Server_Type = My.Settings.Conn_Server_Type
                 .Authentication_Type = My.Settings.Conn_AuthMode
                 .Server_Address = My.Settings.Conn_Server
+                .Server_Port = CInt(Val(My.Settings.Conn_Port))
+
                 .Username = My.Settings.Conn_Username
                 .Password = My.Settings.Conn_Password
                 .Database = My.Settings.Conn_Database
@@ -557,7 +559,8 @@ Module mdlMain
             If .Items.Count > My.Settings.RealTimeListViewMaxRows Then
                 Dim iStart As Integer = .Items.Count - My.Settings.RealTimeListViewMaxRows
                 .BeginUpdate()
-                For k = iStart To 0 Step -1
+                For k = 1 To iStart
+
                     .Items.RemoveAt(0)
                 Next
                 .EndUpdate()
@@ -679,8 +682,9 @@ Module mdlMain
     Public Sub WriteDebug(ByVal sText As String, Optional ByVal Sev _
                         As GalteZa.DLLogger.LogSeverity_Enum = GalteZa.DLLogger.LogSeverity_Enum.Success,
                                          Optional ByVal FunctionName As String = "")
-
+        MyLogger.WriteToLog(sText, Sev, FunctionName)
     End Sub
+
 
 
     Public Function GetAutoConnectServerAddress() As IRepositoryServer
@@ -726,6 +730,12 @@ Module mdlMain
 
     <STAThread>
     Public Sub Main()
+        Application.EnableVisualStyles()
+        InitLog()
+        InitReg()
+        InitKey()
+        initCache()
+        Application.Run(New frmMain)
     End Sub
 
 End Module

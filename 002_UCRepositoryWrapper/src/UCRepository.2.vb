@@ -22,13 +22,6 @@ Partial Public Class UCRepository
         ModifyRepository_EditExistingGroup = 4
     End Enum
 
-    Public Enum GroupNumberDisplayEnum
-        GroupNumberDisplay_None = 0
-        GroupNumberDisplay_FluidServerCount = 1
-        GroupNumberDisplay_FluidServerCountShowZeros = 2
-        GroupNumberDisplay_FluidServerCountWithSuperfluous = 3
-        GroupNumberDisplay_FullServerCount_ShowZeros = 4
-    End Enum
     Public Property GroupNumberDisplay As GroupNumberDisplayEnum
     Public Property AutoExpandAll As Boolean
     Public Property EnterActsAsDoubleClick As Boolean
@@ -255,8 +248,8 @@ Partial Public Class UCRepository
         Try
             If Not (DTIsReady) Or (forceReload = True) Then
                 LoadDataTables = _RepositoryItems.Load
-                DT = _RepositoryItems(DLRepositoryCollection.RepositoryType_Enum.Servers)
-                DT_Groups = _RepositoryItems(DLRepositoryCollection.RepositoryType_Enum.Groups)
+                DT = _RepositoryItems.Data(DLRepositoryCollection.RepositoryType_Enum.Servers)
+                DT_Groups = _RepositoryItems.Data(DLRepositoryCollection.RepositoryType_Enum.Groups)
             End If
             DTIsReady = LoadDataTables
         Catch ex As Exception
@@ -517,7 +510,7 @@ Partial Public Class UCRepository
     End Sub
 
     Private Sub mnuMain_Reload_Click(sender As Object, e As System.EventArgs) Handles mnuMain_Reload.Click
-        FillTree(forceNewTree:=False)
+        FillTree(forceReload:=False)
     End Sub
 
     Private Sub TreeView1_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles TreeView1.MouseDown
@@ -603,7 +596,7 @@ Partial Public Class UCRepository
 
     Private Sub DoEvents()
         Try
-            My.Application.DoEvents()
+            Application.DoEvents()
         Catch ex As Exception
             ReportError(ex)
         End Try

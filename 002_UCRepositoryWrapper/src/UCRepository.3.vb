@@ -35,6 +35,19 @@ Partial Public Class UCRepository
         _RepositoryItems = New GalteZa.DLRepositoryCollection()
     End Sub
 
+    ''' <summary>
+    ''' Uses the host's logger and registry for the whole library. The collection made by New()
+    ''' took the library's logger, so its connection is given the host's.
+    ''' </summary>
+    Public Sub New(logger As GalteZa.DLLogger, reg As GalteZa.DLRegistry)
+        Me.New()
+        If logger IsNot Nothing Then
+            mdlMain.MyLogger = logger
+            _RepositoryItems.Connection.LoggerObject = logger
+        End If
+        If reg IsNot Nothing Then mdlMain.Reg = reg
+    End Sub
+
 #Region "Tree Events"
 
 #Region "MainMenu and Buttons handlers"
@@ -213,7 +226,7 @@ Partial Public Class UCRepository
         Next
     End Sub
 
-    Private Sub DlWindowTitle1_Close_MouseClick(sender As Object, e As System.EventArgs)
+    Private Sub DlWindowTitle1_Close_MouseClick(sender As Object, e As System.EventArgs) Handles DlWindowTitle1.Close_MouseClick
         RaiseEvent Closed()
     End Sub
 

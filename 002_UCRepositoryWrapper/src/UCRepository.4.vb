@@ -20,7 +20,6 @@ Partial Public Class UCRepository
 
     Public Delegate Sub ClosedEventHandler()
     Public Delegate Sub RepositoryItemSelectedEventHandler(ItemType As DLRepositoryCollection.RepositoryType_Enum, ServerDetails As Interfaces.DLGlobalInterfaces.IRepositoryServer, GroupDetails As Interfaces.DLGlobalInterfaces.IRepositoryGroup)
-    Private Delegate Sub _FindAndMarkDelegate(NodeName As String, NodeImageKey As String)
 
 
     ''' <summary>

@@ -8,7 +8,7 @@ Imports UCRepositoryWrapper.GalteZa
 Friend Module mdlMain
 
     Friend MyLogger As New DLLogger
-    Friend Reg As DLRegistry
+    Friend Reg As New DLRegistry
 
     ''' <summary>
     ''' Logs the error through MyLogger, and shows it when includeMsgBox is True.

@@ -10,7 +10,7 @@ Public Class ucServerInfo
         End Set
     End Property
 
-    Private Sub setData()
+    Public Sub setData()
         Try
             btnRefresh.Enabled = False
             Me.Cursor = Cursors.WaitCursor

@@ -313,12 +313,12 @@ Public Class DLRepositoryCollection
                 retVal.serverGuid = dr("serverGuid")
                 retVal.serverAddress = dr("serverAddress")
                 retVal.serverLogicalname = dr("serverLogicalname")
-                retVal.serverComments = dr("serverComments")
+                If Not IsDBNull(dr("serverComments")) Then retVal.serverComments = dr("serverComments")
                 retVal.AuthenticationType = [Enum].Parse(GetType(SQLLibConnectionSettings.Authentication_Type_Enum), dr("AuthenticationTypeValue"))
                 retVal.username = dr("serverUsername")
                 retVal.password = dr("serverPassword")
-                If dr("DefaultDatabase") IsNot Nothing Then retVal.defaultDatabase = dr("DefaultDatabase")
-                If dr("ServerTypeEnum") IsNot Nothing Then retVal.serverType = dr("ServerTypeEnum")
+                If Not IsDBNull(dr("DefaultDatabase")) Then retVal.defaultDatabase = dr("DefaultDatabase")
+                If Not IsDBNull(dr("ServerTypeEnum")) Then retVal.serverType = dr("ServerTypeEnum")
                 retVal.protocol = [Enum].Parse(GetType(SQLLibConnectionSettings.Server_Protocol_Enum), dr("protocol"))
                 retVal.Encrypt = dr("Encrypt")
                 dr = Nothing
@@ -363,8 +363,8 @@ Public Class DLRepositoryCollection
                 retVal.Authentication_Type = [Enum].Parse(GetType(SQLLibConnectionSettings.Authentication_Type_Enum), dr("AuthenticationTypeValue"))
                 retVal.Username = dr("serverUsername")
                 retVal.Password = dr("serverPassword")
-                If dr("DefaultDatabase") IsNot Nothing Then retVal.Database = dr("DefaultDatabase")
-                If dr("ServerTypeEnum") IsNot Nothing Then retVal.Server_Type = dr("ServerTypeEnum")
+                If Not IsDBNull(dr("DefaultDatabase")) Then retVal.Database = dr("DefaultDatabase")
+                If Not IsDBNull(dr("ServerTypeEnum")) Then retVal.Server_Type = dr("ServerTypeEnum")
                 retVal.Server_Protocol = [Enum].Parse(GetType(SQLLibConnectionSettings.Server_Protocol_Enum), dr("protocol"))
                 retVal.Encrypt = dr("Encrypt")
                 dr = Nothing
@@ -426,7 +426,7 @@ Public Class DLRepositoryCollection
             With dr
                 ' ServerTypeValue text is mapped to the enum. Text matching none of the three
                 ' names leaves Server_Type at its default.
-                If .Item("ServerTypeValue") IsNot Nothing Then
+                If Not IsDBNull(.Item("ServerTypeValue")) Then
                     If .Item("ServerTypeValue") = "SQL Server" Then
                         retVal.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer
                     ElseIf .Item("ServerTypeValue") = "MySQL" Then
@@ -437,12 +437,12 @@ Public Class DLRepositoryCollection
                 End If
 
                 retVal.Server_Address = .Item("serverAddress")
-                ' Authentication type and protocol are stored as enum member names and parsed
-                ' back. An unknown name throws, and the settings built so far are returned.
+                ' Authentication type and protocol are stored as enum names or numbers and parsed
+                ' back. An unknown value throws, and the settings built so far are returned.
                 retVal.Authentication_Type = [Enum].Parse(GetType(SQLLibConnectionSettings.Authentication_Type_Enum), .Item("AuthenticationTypeValue"))
                 retVal.Username = .Item("serverUsername")
                 retVal.Password = .Item("serverPassword")
-                If .Item("DefaultDatabase") IsNot Nothing Then retVal.Database = .Item("DefaultDatabase")
+                If Not IsDBNull(.Item("DefaultDatabase")) Then retVal.Database = .Item("DefaultDatabase")
                 retVal.Server_Protocol = [Enum].Parse(GetType(SQLLibConnectionSettings.Server_Protocol_Enum), .Item("protocol"))
                 retVal.Encrypt = .Item("Encrypt")
             End With
@@ -565,7 +565,7 @@ Public Class DLRepositoryCollection
         Dim Result As DataRow = Nothing
         Try
             If ObjectType = RepositoryType_Enum.Servers Then
-                Result = _RepositoryDataset.Tables("Servers").Rows.Find(ObjectName)
+                Result = _RepositoryDataset.Tables("Servers").Rows.Cast(Of DataRow)().FirstOrDefault(Function(r) r("ServerLogicalName").ToString() = ObjectName)
             ElseIf ObjectType = RepositoryType_Enum.Groups Then
                 Result = _RepositoryDataset.Tables("Groups").Rows.Find(ObjectName)
             End If
@@ -612,6 +612,30 @@ Public Class DLRepositoryCollection
         End With
 
 
+    End Sub
+
+    ''' <summary>
+    ''' Points the connection at the DLRepository database on the repository server saved in the
+    ''' registry by the repository configuration (the values UCRepository.loadSettingsFromReg
+    ''' reads), so serverLoad and the other commands work without a UCRepository tree, as for the
+    ''' program's /connect:{guid}.
+    ''' </summary>
+    Public Sub InitStandaloneConnection()
+        Dim authType As String
+        Try
+            With _MyConnection.Settings
+                .Server_Address = Reg.GetValue("Server_Address", Nothing, False)
+                authType = Reg.GetValue("Authentication_Type", SQLLibConnectionSettings.Authentication_Type_Enum.Authentication_Type_Windows, True)
+                [Enum].TryParse(authType, .Authentication_Type)
+                .Username = Reg.GetValue("Username", "sa", True)
+                .Password = Reg.GetValue("Password", "", True)
+                .Database = "DLRepository"
+            End With
+            ' The connection string is built again from these settings on its next use.
+            _MyConnection.ConnectionString = Nothing
+        Catch ex As Exception
+            ReportError(ex, "DLRepositoryCollection.InitStandaloneConnection", DLLogger.LogSeverity_Enum.LogSeverity_Error, False, Nothing)
+        End Try
     End Sub
 
     Public Function Load() As Boolean

@@ -1,0 +1,3 @@
+Public Class VelveMex
+    Inherits UCRepositoryWrapper.DLAlphaButton
+End Class
