@@ -1070,6 +1070,7 @@ Partial Class frmMain
         '
         Me.DlsqlAuthDialog1.Location = New System.Drawing.Point(6, 19)
         Me.DlsqlAuthDialog1.Name = "DlsqlAuthDialog1"
+        Me.DlsqlAuthDialog1.ShowTestConnection = False
         Me.DlsqlAuthDialog1.Size = New System.Drawing.Size(562, 238)
         Me.DlsqlAuthDialog1.TabIndex = 0
         '

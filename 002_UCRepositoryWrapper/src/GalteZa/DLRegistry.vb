@@ -82,8 +82,10 @@ Public Class DLRegistry
     Public Function SetValue(ByVal valueName As String, ByVal value As Object, Optional ByVal objectType As Microsoft.Win32.RegistryValueKind = RegistryValueKind.String) As Boolean
 
         Try
-
+            ' Mono refuses a number written as String, which Windows converts; convert it here.
+            If objectType = RegistryValueKind.String Then value = CStr(value)
             Registry.SetValue(GetKeyName(True), valueName, value, objectType)
+
 
         Catch ex As Exception
             ' Failures here are neither logged nor stored in LastException.
