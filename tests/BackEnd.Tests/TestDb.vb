@@ -6,6 +6,8 @@ Public Module TestDb
 
     Public ReadOnly Host As String = If(Environment.GetEnvironmentVariable("TEST_DB_HOST"), "127.0.0.1")
     Public ReadOnly Database As String = If(Environment.GetEnvironmentVariable("TEST_DB_NAME"), "logtest")
+    ''' <summary>A database of the same user with no log table.</summary>
+    Public ReadOnly EmptyDatabase As String = If(Environment.GetEnvironmentVariable("TEST_DB_EMPTY"), "logempty")
     Public ReadOnly User As String = If(Environment.GetEnvironmentVariable("TEST_DB_USER"), "loguser")
     Public ReadOnly Password As String = If(Environment.GetEnvironmentVariable("TEST_DB_PASSWORD"), "logpass")
 
@@ -33,9 +35,10 @@ Public Module TestDb
         Return s
     End Function
 
-    Public Function Connect(serverType As SQLLibConnectionSettings.Server_Type_Enum) As SqlLib
+    Public Function Connect(serverType As SQLLibConnectionSettings.Server_Type_Enum, Optional sDatabase As String = Nothing) As SqlLib
         Dim lib1 As New SqlLib(New DLLogger)
         lib1.Settings = Settings(serverType)
+        If sDatabase IsNot Nothing Then lib1.Settings.Database = sDatabase
         Return lib1
     End Function
 
