@@ -64,13 +64,13 @@ Partial Public Class frmMain
             Dim sSource As String
             ' Column 2 holds the source, and tab index 2 is the message search tab.
             sSource = ListView1.SelectedItems(0).SubItems(2).Text
-            cboSources.SelectedItem = sSource
+            cboSources.Text = sSource
             TabControl1.SelectTab(2)
             txtSearch_Message.Select()
         End If
     End Sub
 
-    Private Sub DefaultColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DefaultColorToolStripMenuItem.Click, mnuHighlightSelectedSource.Click
+    Private Sub DefaultColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DefaultColorToolStripMenuItem.Click
 
         Dim oSelectedItems As ListView.SelectedListViewItemCollection = ListView1.SelectedItems
         Dim CurrentCell As ListViewItem.ListViewSubItem = Nothing
@@ -318,6 +318,8 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub f_RepositoryItemSelected(ItemType As GalteZa.DLRepositoryCollection.RepositoryType_Enum, ServerDetails As GalteZa.Interfaces.DLGlobalInterfaces.IRepositoryServer, GroupDetails As GalteZa.Interfaces.DLGlobalInterfaces.IRepositoryGroup) Handles fRepository.RepositoryItemSelected
+        ' A group carries no server details, so only a server selection fills the editor.
+        If ItemType <> GalteZa.DLRepositoryCollection.RepositoryType_Enum.Servers Then Exit Sub
         Dim ConnSettings As GalteZa.SQLLibConnectionSettings = DlsqlAuthDialog1.ConnectionSettings
 
         With ConnSettings
@@ -429,9 +431,11 @@ Partial Public Class frmMain
             End If
 
             ' Scripts are read from the SQL_Scripts folder under the application's startup path.
-            DlsqlAuthDialog1.SqllibConnection.ExecuteCommandFromFile(Application.StartupPath & "\SQL_Scripts\" & sFileName, sBatchDelimiter, False, sSkipLines)
-
-            MsgBox("Sucessfully deployed tblLog Extension on " & DlsqlAuthDialog1.ConnectionSettings.Database, MsgBoxStyle.Information)
+            If DlsqlAuthDialog1.SqllibConnection.ExecuteCommandFromFile(Application.StartupPath & "\SQL_Scripts\" & sFileName, sBatchDelimiter, False, sSkipLines) Then
+                MsgBox("Successfully deployed tblLog Extension on " & DlsqlAuthDialog1.ConnectionSettings.Database, MsgBoxStyle.Information)
+            Else
+                MsgBox("Could not deploy tblLog Extension on " & DlsqlAuthDialog1.ConnectionSettings.Database & ", see the log for details.", MsgBoxStyle.Exclamation)
+            End If
         Else
             MsgBox("Could not install extension: " & rStatus.ToString, MsgBoxStyle.Exclamation)
         End If

@@ -11,14 +11,14 @@ Partial Public Class frmMain
     Private Sub ver_DownloadCompleted(isSuccess As Boolean) Handles ver.DownloadCompleted
         btnUpgrade.Enabled = True
         pbUpgrade.Value = 0
-        If (MsgBox("Download completed. Run Update?", MsgBoxStyle.YesNo, Nothing) = MsgBoxResult.Yes) Then
+        If isSuccess AndAlso (MsgBox("Download completed. Run Update?", MsgBoxStyle.YesNo, Nothing) = MsgBoxResult.Yes) Then
             ' End stops the whole application right after launching the downloaded file, so
             ' nothing after this line runs when the user accepts.
             Process.Start(ver.LocalFile)
             End
 
         End If
-        ' Reached only when the user declines to run the update.
+        ' Reached when the download failed or the user declines to run the update.
         pUpgradeProgress.Visible = False
 
     End Sub

@@ -19,6 +19,7 @@ Partial Public Class frmMain
             lblVersionInfo.Text = "Version " & Application.ProductVersion
             lblVersionInfo2.Text = Application.ProductName & " " & Application.ProductVersion
             DlDebugConsole1.LoggerObject = MyLogger
+            Me.wbHtmlHelp.Navigate(IO.Path.Combine(Application.StartupPath, "Help", "index.html"))
 
             IsConnectionOK = LoadSQLSettings()
             If IsConnectionOK Then
@@ -109,7 +110,7 @@ Partial Public Class frmMain
     Private Sub SearchThisSourceToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SearchThisSourceToolStripMenuItem.Click
         Dim tnSource As TreeNode = _SelectedSourceNode()
         If tnSource IsNot Nothing Then
-            cboSources.SelectedItem = tnSource.Name
+            cboSources.Text = tnSource.Name
             TabControl1.SelectTab(2)
             txtSearch_Message.Select()
         End If
@@ -126,6 +127,12 @@ Partial Public Class frmMain
     Private Sub _ExploreSource(sSource As String)
         TabControl1.SelectTab(0)
         Dim tnFound() As TreeNode = TreeView1.Nodes.Find(sSource, True)
+        ' A source that started logging after the tree was filled needs a fresh tree.
+        If tnFound.Length = 0 Then
+            RefillExplorerTree()
+            tnFound = TreeView1.Nodes.Find(sSource, True)
+        End If
+
         If tnFound.Length > 0 Then
             TreeView1.SelectedNode = tnFound(0)
             tnFound(0).EnsureVisible()
@@ -186,19 +193,17 @@ Partial Public Class frmMain
 
     Private Sub TimerLogMain_Tick(sender As Object, e As EventArgs) Handles TimerLogMain.Tick
         DisplayNewLogData(False)
-        txtCurrentInterval.Text = TimerLogMain.Interval & " ms"
+        txtCurrentInterval.Text = TimerLogMain.Interval.ToString
     End Sub
 
     Private Sub TimerTimeDisplay_Tick(sender As Object, e As EventArgs) Handles TimerTimeDisplay.Tick
         If LastLineDate = Date.MinValue Then Exit Sub
         Try
-            ' The server clock is read once and then advanced by the stopwatch.
-            If LastServerTime = Date.MinValue Then
-                LastServerTime = SqlConn.GetServerTime()
-                LastServerTimeSW.Restart()
-            End If
+            ' The server clock is read once, by the Server Stats load that sets LastServerTime and
+            ' starts the stopwatch, and then advanced by the stopwatch.
+            If LastServerTime = Date.MinValue Then _UpdateServerData()
             Dim tsSince As TimeSpan = LastServerTime.Add(LastServerTimeSW.Elapsed) - LastLineDate
-            stxt_TimeFromLastLine.Text = "Last line " & tsSince.ToString("d\.hh\:mm\:ss") & " ago"
+            stxt_TimeFromLastLine.Text = "Time from last line: " & tsSince.ToString("d\.hh\:mm\:ss")
         Catch ex As Exception
             ReportError(ex, "TimerTimeDisplay", GalteZa.DLLogger.LogSeverity_Enum.Verbose, False, Nothing)
         End Try
@@ -317,6 +322,15 @@ Partial Public Class frmMain
                 lvSearchResults.Items.Clear()
                 MsgBox("The search failed, see the log for details.", MsgBoxStyle.Exclamation)
             Else
+                ' The query returns one row past the limit, the last in the search order, to tell
+                ' that more exist. FillListViewWithSQL leaves out the first rows past its maximum,
+                ' so that extra row is moved to the top to be the one left out.
+                If dt.Rows.Count > My.Settings.Search_MaximumLines Then
+                    Dim drExtra As DataRow = dt.NewRow
+                    drExtra.ItemArray = dt.Rows(dt.Rows.Count - 1).ItemArray
+                    dt.Rows.RemoveAt(dt.Rows.Count - 1)
+                    dt.Rows.InsertAt(drExtra, 0)
+                End If
                 FillListViewWithSQL(lvSearchResults, dt, My.Settings.Search_MaximumLines, True, False, False, "Results", True)
             End If
         Catch ex As Exception

@@ -904,6 +904,7 @@ Partial Class frmMain
         Me.dtSearchFrom.CustomFormat = "yyyy-MM-dd HH:mm"
         Me.dtSearchFrom.Format = System.Windows.Forms.DateTimePickerFormat.Custom
         Me.dtSearchFrom.Location = New System.Drawing.Point(102, 3)
+        Me.dtSearchFrom.Enabled = False
         Me.dtSearchFrom.Name = "dtSearchFrom"
         Me.dtSearchFrom.Size = New System.Drawing.Size(140, 20)
         Me.dtSearchFrom.TabIndex = 2
@@ -923,6 +924,7 @@ Partial Class frmMain
         Me.dtSearchTo.CustomFormat = "yyyy-MM-dd HH:mm"
         Me.dtSearchTo.Format = System.Windows.Forms.DateTimePickerFormat.Custom
         Me.dtSearchTo.Location = New System.Drawing.Point(273, 3)
+        Me.dtSearchTo.Enabled = False
         Me.dtSearchTo.Name = "dtSearchTo"
         Me.dtSearchTo.Size = New System.Drawing.Size(140, 20)
         Me.dtSearchTo.TabIndex = 4

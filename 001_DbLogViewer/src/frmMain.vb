@@ -81,13 +81,14 @@ Partial Public Class frmMain
 
     End Function
 
-    Private Function GetSourceLogDetails(ByVal SourceName As String, Optional ByVal DaysBack As Integer = -1) As DataTable
+    Private Function GetSourceLogDetails(ByVal SourceName As String, Optional ByVal DaysBack As Integer = -1, Optional ByVal TopRows As Integer = -1) As DataTable
         Dim oResult As DataTable = Nothing
         _m_HG()
         Try
             ' -1 means "use the saved default", so callers that pass no value get
             ' My.Settings.DaysBackDefault.
             If DaysBack = -1 Then DaysBack = My.Settings.DaysBackDefault
+            If TopRows = -1 Then TopRows = My.Settings.SQLTopDefault
 
             Dim sSQLQuery As String = ""
             If SqlConn.Settings.Server_Type = 1 Then
@@ -99,10 +100,10 @@ Partial Public Class frmMain
             ElseIf SqlConn.Settings.Server_Type = 3 Then
                 sSQLQuery = Replace(My.Settings.SQL_GetSourceDetails_ALL_PostgreSQL, "%1", DaysBack.ToString)
             End If
-            ' Single quotes are doubled because the name goes straight into the SQL text. For
-            ' example a'b becomes a''b.
-            sSQLQuery = Replace(sSQLQuery, "%2", Replace(SourceName, "'", "''"))
-            sSQLQuery = Replace(sSQLQuery, "%3", My.Settings.SQLTopDefault)
+            ' The name goes straight into the SQL text, so single quotes are doubled (a'b becomes
+            ' a''b) and, on MySQL, backslashes too.
+            sSQLQuery = Replace(sSQLQuery, "%2", EscapeSqlLiteral(SourceName))
+            sSQLQuery = Replace(sSQLQuery, "%3", TopRows)
 
             Application.DoEvents()
             oResult = SqlConn.OpenDataTable(sSQLQuery, "", -1, False, Nothing, False)
@@ -317,10 +318,11 @@ Partial Public Class frmMain
                         If CountCritical > 0 Then
                             setAlertIcon(CountCritical)
                         Else
-                            ' With no error sources the window icon goes back to the one kept in
-                            ' formOriginalIcon, if set.
+                            ' With no error sources the window and tray icons go back to the one
+                            ' kept in formOriginalIcon, if set.
                             If Not Me.formOriginalIcon Is Nothing Then
                                 Me.Icon = Me.formOriginalIcon
+                                NotifyIcon1.Icon = Me.Icon
                             End If
                         End If
 
@@ -333,8 +335,9 @@ Partial Public Class frmMain
                     If bGetALLHistory = False Then
                         LogData = GetSourceLogDetails(FillSelectedSource)
                     Else
-                        ' 10000 days stands in for "all history" in the same days-back query.
-                        LogData = GetSourceLogDetails(FillSelectedSource, 10000)
+                        ' 10000 days and Integer.MaxValue rows stand in for "all history" in the same
+                        ' days-back query.
+                        LogData = GetSourceLogDetails(FillSelectedSource, 10000, Integer.MaxValue)
                     End If
 
                     Dim thisNode As TreeNode() = Me.TreeView1.Nodes.Find(FillSelectedSource, True)
@@ -376,8 +379,8 @@ Partial Public Class frmMain
         End If
     End Sub
     ''' <summary>
-    ''' Removes a trailing bracket only when it holds nothing but a number. For example "Alpha [12]"
-    ''' becomes "Alpha". Any other text, or an error, returns the input unchanged.
+    ''' Removes the item count FillTree appends to a source node. For example "Alpha [25 Items]" or
+    ''' "Alpha [12]" becomes "Alpha". Any other bracket, or an error, returns the input unchanged.
     ''' </summary>
     Private Function _StripNumOfItemsFromNodeText(ByVal inText As String) As String
         Dim oResult As String = inText
@@ -387,7 +390,7 @@ Partial Public Class frmMain
             Dim iToNum As Integer = InStr(inText, "]")
 
             If iToNum > iFromNum Then
-                If IsNumeric(inText.Substring(iFromNum, iToNum - iFromNum - 1)) Then
+                If IsNumeric(Replace(inText.Substring(iFromNum, iToNum - iFromNum - 1), " Items", "")) Then
                     oResult = Trim(Strings.Left(oResult, iFromNum - 1))
                 End If
             End If
@@ -500,6 +503,8 @@ Partial Public Class frmMain
                 EnableDisableTimers(False)
                 ' Only this branch turns the server info timer on. Every other tab turns it off.
                 Me.TimerServerInfo.Enabled = True
+                Me.stxt_TimeFromLastLine.ForeColor = Color.Gray
+                Me.pRealTimeNavigation.Visible = False
 
             Else
 

@@ -442,7 +442,7 @@ Module mdlMain
         Return sSearch
     End Function
 
-    Private Function EscapeSqlLiteral(ByVal value As String) As String
+    Friend Function EscapeSqlLiteral(ByVal value As String) As String
         If value Is Nothing Then Return value
         ' Single quotes are doubled, so "it's" becomes "it''s". MySQL also treats a backslash as
         ' an escape by default, so backslashes are doubled there too.

@@ -313,8 +313,8 @@ Partial Public Class DLTreeViewExtender
             ' top-level search, including those done by the getNodeBy helpers.
             TNC.Clear()
 
-            ' At least one root node is required. On an empty tree Nodes(0) throws before the Try
-            ' is entered.
+            ' An empty tree has nothing to find.
+            If tView.Nodes.Count = 0 Then Return TNC
             internalRoot = tView.Nodes(0)
             tcol = tView.Nodes
         Else

@@ -209,9 +209,17 @@ Public Class MasterBrowseList
 
         ' MAX_PREFERRED_LENGTH lets the API allocate the whole list; any result other than
         ' NERR_SUCCESS yields an empty array.
+        Try
         ret = NetServerEnum(0, 101, pBuf, MAX_PREFERRED_LENGTH,
             setReadCount, setTotalCount, ServerTypeOfInterest,
             EnumDomainName, 0)
+        Catch ex As Exception
+            ' netapi32 exists on Windows only. Elsewhere the failure is reported and the list is
+            ' empty.
+            Marshal.FreeBSTR(EnumDomainName)
+            ReportError(ex, "MBL.GetMasterBrowseList")
+            Return New MACHINE() {}
+        End Try
 
         Marshal.FreeBSTR(EnumDomainName)
 

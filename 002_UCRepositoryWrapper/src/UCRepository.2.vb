@@ -188,7 +188,7 @@ Partial Public Class UCRepository
         Get
             Dim result As String = Nothing
             If TreeView1.SelectedNode IsNot Nothing AndAlso TreeView1.SelectedNode.ImageKey.Contains("Group") Then
-                result = CStr(TreeView1.SelectedNode.Tag)
+                result = Replace(CStr(TreeView1.SelectedNode.Tag), "/hl/", "")
             End If
             Return result
         End Get
@@ -226,7 +226,7 @@ Partial Public Class UCRepository
     ''' <summary>
     ''' Requires _RepositoryItems and its Connection to exist. Values are read in order, so an
     ''' exception keeps the ones already assigned and skips the rest. Username falls back to "sa",
-    ''' Password to "", and instant groups to enabled.
+    ''' Password to "", and instant groups to enabled. The database is always DLRepository.
     ''' </summary>
     Public Sub loadSettingsFromReg()
         Dim authType As String
@@ -237,6 +237,7 @@ Partial Public Class UCRepository
                 [Enum].TryParse(authType, .Authentication_Type)
                 .Username = Reg.GetValue("Username", "sa", True)
                 .Password = Reg.GetValue("Password", "", True)
+                .Database = "DLRepository"
                 EnableInstantGroups = Reg.GetValue("InstantGroups", "True", True)
             Catch ex As Exception
                 ReportError(ex)
@@ -246,6 +247,7 @@ Partial Public Class UCRepository
 
     Private Function LoadDataTables(Optional ByVal forceReload As Boolean = False) As Boolean
         Try
+            LoadDataTables = DTIsReady
             If Not (DTIsReady) Or (forceReload = True) Then
                 LoadDataTables = _RepositoryItems.Load
                 DT = _RepositoryItems.Data(DLRepositoryCollection.RepositoryType_Enum.Servers)
@@ -340,9 +342,13 @@ Partial Public Class UCRepository
 
     Private Sub ConnectToSelectedItems(ByVal sender As Object, ByVal e As EventArgs, ByVal IsDoubleClick As Boolean)
 
-        ' Always reports the Servers type, and IsDoubleClick is not passed on. Selecting a group
-        ' through cMenu_Group sends selectedServer as Nothing.
-        RaiseEvent RepositoryItemSelected(DLRepositoryCollection.RepositoryType_Enum.Servers, selectedServerDetails(selectedServer), Nothing)
+        ' A server node reports the server and a group node the group; other nodes report
+        ' nothing. IsDoubleClick is not passed on.
+        If selectedServer IsNot Nothing Then
+            RaiseEvent RepositoryItemSelected(DLRepositoryCollection.RepositoryType_Enum.Servers, selectedServerDetails(selectedServer), Nothing)
+        ElseIf selectedGroup <> "" Then
+            RaiseEvent RepositoryItemSelected(DLRepositoryCollection.RepositoryType_Enum.Groups, Nothing, _RepositoryItems.groupLoad(Nothing, selectedGroup))
+        End If
 
     End Sub
 

@@ -81,7 +81,7 @@ Partial Public Class UCRepository
     ''' Count - 1, so with 3 hits repeated Next goes 0, 1, 2, 2.
     ''' </summary>
     Private Sub _SearchResultsTagNext(Optional bMoveForward As Boolean = True)
-        If Me.TreeView1.HighlightedNodes IsNot Nothing Then
+        If Me.TreeView1.HighlightedNodes IsNot Nothing AndAlso Me.TreeView1.HighlightedNodes.Count > 0 Then
             With Me.TreeView1.HighlightedNodes
                 If bMoveForward Then
                     If _NodeNavigator < (.Count - 1) Then
@@ -171,6 +171,7 @@ Partial Public Class UCRepository
         If e.KeyCode = Keys.Enter And txtSuperSearch.Text <> "" Then
             Dim rgx As List(Of TreeNode)
             rgx = Me.TreeView1.FindAll(txtSuperSearch.Text, True, False, True, False, Nothing, True, True, True, True, True, True, False)
+            _NodeNavigator = 0
             Me.lblNumSearchResults.Text = rgx.Count
             Me.TreeView1.Select()
         End If
@@ -192,6 +193,7 @@ Partial Public Class UCRepository
         ' Places the caret after the inserted text.
         Me.txtSuperSearch.SelectionStart = (Me.txtSuperSearch.TextLength)
         Me.TreeView1.FindAll(txtSuperSearch.Text, True, False, True, False, Nothing, True, True, True, True, True, True, False)
+        _NodeNavigator = 0
     End Sub
 
 #End Region
@@ -240,10 +242,10 @@ Partial Public Class UCRepository
     End Sub
 
     Private Sub mnuUnassignServerFromGroup_Click(sender As System.Object, e As System.EventArgs) Handles mnuUnassignServerFromGroup.Click
-        ' Group nodes carry their group name in Tag, set in FillTree. Servers listed at the root
-        ' have no parent and are ignored here.
+        ' Group nodes carry their group name in Tag, set in FillTree, plus the search highlight
+        ' marker while highlighted. Servers listed at the root have no parent and are ignored here.
         If TreeView1.SelectedNode.Parent IsNot Nothing Then
-            Dim groupname As String = TreeView1.SelectedNode.Parent.Tag
+            Dim groupname As String = Replace(TreeView1.SelectedNode.Parent.Tag, "/hl/", "")
             Me._RepositoryItems.serverGroupUnassign(Me.selectedServer, groupname)
         End If
     End Sub
@@ -259,13 +261,14 @@ Partial Public Class UCRepository
             Me.ServerInfoToolStripMenuItem.Visible = False
         End If
         If TreeView1.SelectedNode IsNot Nothing Then
-            ' The context menu depends on the node's ImageKey. For any other key, both menus keep
-            ' their current visibility.
-            Select Case TreeView1.SelectedNode.ImageKey
-                Case "Server", "Server_Opened"
+            ' The context menu depends on the node's ImageKey ("Server..." or "Group..."), as read
+            ' by selectedServer and selectedGroup. For any other node, both menus keep their
+            ' current visibility.
+            Select Case True
+                Case selectedServer IsNot Nothing
                     Me.cMenu_Server.Visible = True
                     Me.cMenu_Group.Visible = False
-                Case "Group"
+                Case selectedGroup <> ""
                     Me.cMenu_Server.Visible = False
                     Me.cMenu_Group.Visible = True
             End Select
@@ -386,7 +389,7 @@ Partial Public Class UCRepository
         Dim dtVersions As DataTable
         Try
             If EnableInstantGroups Then
-                mAllServerVersions = New GalteZa.SQLLibMultiplier(MyLogger)
+                mAllServerVersions = getRepositoryAsSQLLibMultiplierObject(True, 5)
                 dtVersions = mAllServerVersions.getSQLServerVersion(True)
                 WriteDebug("getAllServerVersions completed with " & dtVersions.Rows.Count.ToString() & " Row/s", "", GalteZa.DLLogger.LogSeverity_Enum.LogSeverity_Verbose)
                 ' Assigned only on success. A value of Nothing here makes _handleInstantGroups
@@ -506,6 +509,7 @@ Partial Public Class UCRepository
                         End If
                         allImage = ImageList1.Images("Group_Yellow")
                         allImage = embedNumberInIcon(DT.Rows.Count, CType(allImage, Bitmap))
+                        If ImageList1.Images.ContainsKey("Group_All") Then ImageList1.Images.RemoveByKey("Group_All")
                         ImageList1.Images.Add("Group_All", allImage)
                         node.ImageKey = "Group_All"
                         node.SelectedImageKey = "Group_All"
@@ -674,7 +678,7 @@ Partial Public Class UCRepository
         ' The deploy events also toggle this panel, and here it is shown and hidden around the
         ' call.
         pProgressbarPanel.Visible = True
-        _RepositoryItems.DeployRepositoryDatabase(ConnLib)
+        DeployRepositoryDatabase = _RepositoryItems.DeployRepositoryDatabase(ConnLib)
         pProgressbarPanel.Visible = False
     End Function
 

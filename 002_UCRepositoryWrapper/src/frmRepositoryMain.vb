@@ -10,12 +10,14 @@ Public Class frmRepositoryMain
     Public Event RepositoryItemSelected As UCRepository.RepositoryItemSelectedEventHandler
 
     ''' <summary>
-    ''' The library logs to the host's logger. Without a registry from the host, the library's
-    ''' settings are kept under the shared registry name.
+    ''' The library logs to the host's logger. Unless the host has already given the library its
+    ''' registry (New UCRepository(logger, reg), as the program's /connect does), the library's
+    ''' settings are kept under the host's product key, so the repository configured here is the
+    ''' one /connect reads.
     ''' </summary>
     Public Sub New(logger As DLLogger)
         If logger IsNot Nothing Then mdlMain.MyLogger = logger
-        If mdlMain.Reg Is Nothing Then mdlMain.Reg = New DLRegistry With {.LoggerObject = mdlMain.MyLogger}
+        If mdlMain.Reg.AppName = "Shared" Then mdlMain.Reg = New DLRegistry With {.AppName = Application.ProductName, .LoggerObject = mdlMain.MyLogger}
 
         ' This call is required by the designer.
         InitializeComponent()

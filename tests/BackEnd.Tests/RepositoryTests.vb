@@ -1,4 +1,5 @@
 Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
 
 ''' <summary>
 ''' The repository parts that need no MS SQL Server: the deploy script as
@@ -122,6 +123,56 @@ Public Class RepositoryTests
         Assert.Equal("master", s.Database)
         Assert.Equal(SQLLibConnectionSettings.Server_Protocol_Enum.adProtocolTCPIP, s.Server_Protocol)
         Assert.True(s.Encrypt)
+    End Sub
+
+    ''' <summary>
+    ''' The repository tree as FillTree builds it (image keys "Group_All", "Group" + count,
+    ''' "Server", "Server_Online"; group names in Tag), searched and right-clicked without a
+    ''' repository server.
+    ''' </summary>
+    <Fact>
+    Public Sub RepositoryTree_SearchAndContextMenu_FollowTheNodesFillTreeMakes()
+        Dim uc As New UCRepositoryWrapper.UCRepository
+        Dim tv As TreeView = GetPrivate(uc, "TreeView1")
+        Dim txt As TextBox = GetPrivate(uc, "txtSuperSearch")
+        Dim search = Sub(sText As String)
+                         txt.Text = sText
+                         CallPrivate(uc, "txtSuperSearch_KeyUp", txt, New KeyEventArgs(Keys.Enter))
+                     End Sub
+
+        ' An empty tree (repository offline): no hits, and the hit navigator has nothing to move to.
+        search("prod")
+        Assert.Equal("0", CStr(GetPrivate(uc, "lblNumSearchResults").Text))
+        CallPrivate(uc, "_SearchResultsTagNext", True)
+
+        Dim nAll = tv.Nodes.Add("<All>", "<All>")
+        nAll.ImageKey = "Group_All"
+        nAll.Nodes.Add("db1", "db1").ImageKey = "Server"
+        Dim nGroup = tv.Nodes.Add("Prod", "Prod")
+        nGroup.ImageKey = "Group1"
+        nGroup.Tag = "Prod"
+        Dim nServer = nGroup.Nodes.Add("db1", "db1")
+        nServer.ImageKey = "Server_Online"
+        nServer.Tag = "host1"
+
+        ' Two hits, moved to the second; a new search with one hit starts again at its first.
+        search("db")
+        CallPrivate(uc, "_SearchResultsTagNext", True)
+        search("prod")
+        CallPrivate(uc, "_SearchResultsTagNext", True)
+        Assert.Same(nGroup, tv.SelectedNode)
+        ' The highlighted group still answers its own name.
+        Assert.Equal("Prod", uc.selectedGroup)
+
+        Dim mnuServer As ToolStripMenuItem = GetPrivate(uc, "cMenu_Server")
+        Dim mnuGroup As ToolStripMenuItem = GetPrivate(uc, "cMenu_Group")
+        CallPrivate(uc, "EnableDisableMenuByContext")
+        Assert.True(mnuGroup.Available)
+        Assert.False(mnuServer.Available)
+        tv.SelectedNode = nServer
+        CallPrivate(uc, "EnableDisableMenuByContext")
+        Assert.True(mnuServer.Available)
+        Assert.False(mnuGroup.Available)
     End Sub
 
 End Class

@@ -177,12 +177,13 @@ Namespace GalteZa
 
         ''' <summary>
         ''' Reads "1.2.3.4", ignoring build metadata after "+" or "-"; Nothing when not a version.
+        ''' Missing parts count as 0, so "1.0.0" equals "1.0.0.0".
         ''' </summary>
         Private Function ParseVersion(sVersion As String) As Version
             Dim vResult As Version = Nothing
             If sVersion Is Nothing Then Return Nothing
             Dim sPlain As String = sVersion.Trim.Split("+"c, "-"c)(0)
-            If Version.TryParse(sPlain, vResult) Then Return vResult
+            If Version.TryParse(sPlain, vResult) Then Return New Version(vResult.Major, vResult.Minor, Math.Max(0, vResult.Build), Math.Max(0, vResult.Revision))
             Return Nothing
         End Function
 
