@@ -71,7 +71,6 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub DefaultColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DefaultColorToolStripMenuItem.Click
-
         Dim oSelectedItems As ListView.SelectedListViewItemCollection = ListView1.SelectedItems
         Dim CurrentCell As ListViewItem.ListViewSubItem = Nothing
 

@@ -149,7 +149,6 @@ Module mdlMain
                 .Authentication_Type = My.Settings.Conn_AuthMode
                 .Server_Address = My.Settings.Conn_Server
                 .Server_Port = CInt(Val(My.Settings.Conn_Port))
-
                 .Username = My.Settings.Conn_Username
                 .Password = My.Settings.Conn_Password
                 .Database = My.Settings.Conn_Database
@@ -560,7 +559,6 @@ Module mdlMain
                 Dim iStart As Integer = .Items.Count - My.Settings.RealTimeListViewMaxRows
                 .BeginUpdate()
                 For k = 1 To iStart
-
                     .Items.RemoveAt(0)
                 Next
                 .EndUpdate()
@@ -684,7 +682,6 @@ Module mdlMain
                                          Optional ByVal FunctionName As String = "")
         MyLogger.WriteToLog(sText, Sev, FunctionName)
     End Sub
-
 
 
     Public Function GetAutoConnectServerAddress() As IRepositoryServer

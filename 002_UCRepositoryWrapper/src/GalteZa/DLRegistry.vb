@@ -86,7 +86,6 @@ Public Class DLRegistry
             If objectType = RegistryValueKind.String Then value = CStr(value)
             Registry.SetValue(GetKeyName(True), valueName, value, objectType)
 
-
         Catch ex As Exception
             ' Failures here are neither logged nor stored in LastException.
             Return False

@@ -84,7 +84,6 @@ Namespace GalteZa
       Trusted = 1
       SQL_Authentication = 2
     End Enum
-
     Public Enum Server_Protocol_Enum As Integer
       'See https://msdn.microsoft.com/en-us/library/ms131122.aspx for different definitions
       adProtocolDefault = 0

@@ -178,7 +178,6 @@ Namespace GalteZa
                 result_value = Nothing
             End If
 
-
             Return result
 
         End Function
@@ -259,7 +258,6 @@ Namespace GalteZa
             Next
             Return bResult
         End Function
-
 
 #End Region
 
@@ -485,7 +483,6 @@ Namespace GalteZa
                 ' The ORDER BY is appended after any WHERE added above.
                 db_query = db_query & " ORDER BY name"
             End If
-
 
             Try
                 If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then

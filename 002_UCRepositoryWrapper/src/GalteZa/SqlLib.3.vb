@@ -482,7 +482,6 @@ TryAgain:
 
             Dim sql As String = "SELECT GETDATE()"
             If Settings.Server_Type <> SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then sql = "SELECT NOW()"
-
             ServerTime = ExecuteCommand_GetSingleResult(sql)
             Return ServerTime
         End Function

@@ -99,7 +99,6 @@ Partial Public Class SqlLib
         CanConnectAndAuthenticate = 3
         TestFailure = 12
     End Enum
-
     Public Enum EnumSQLServerConnectionStringProvider
         ProviderDotNet = 0
         ProviderOleDb = 1

@@ -105,7 +105,6 @@ Namespace GalteZa
             SQLServerVersion_2008orHigher = 10
 
 
-
         End Enum
 
 

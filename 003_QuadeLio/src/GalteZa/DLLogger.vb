@@ -84,7 +84,6 @@ Public Class DLLogger
         LogInDebugOutput = 16
     End Enum
 
-
     Public Enum LogDataType_Enum
         LogNULL = 0
         LogToFile = 1
@@ -337,7 +336,6 @@ Public Class DLLogger
             End If
 
             'RAISE EVENT FIRST
-
             Try
                 ' Handler exceptions are caught here, so a failing subscriber cannot stop the
                 ' list-view event.

@@ -222,7 +222,6 @@ Partial Public Class SqlLib
     ''' <remarks></remarks>
     Public Function ValidateConnectionStatus() As SqlLib.Connection_Status_Enum
 
-
         'Connection string must be present
         Dim isCheckedOk As Boolean = False
         Dim tmpsqlconn As SqlClient.SqlConnection
@@ -309,7 +308,6 @@ Partial Public Class SqlLib
                                 If Me.Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
                                     'Prova secondo tentativo
                                     Me.ConnectionString = buildConnectionStringForPostgreSQL(False)
-
                                     tmpsqlconn_odbc = New OdbcConnection(Me.ConnectionString)
                                     tmpsqlconn_odbc.Open()
                                 End If

@@ -206,7 +206,6 @@ Partial Public Class SqlLib
                             cBuilder.DataSource = "admin:" & .Server_Address
                         End If
                         If .Server_Port > 0 Then cBuilder.DataSource &= "," & .Server_Port
-
                         If .Database <> "" Then
                             cBuilder.InitialCatalog = .Database
                         End If
@@ -310,7 +309,6 @@ Partial Public Class SqlLib
 
 
         Const SubName = "OpenDataTable"
-
 
         OpenDataTable = Nothing
 

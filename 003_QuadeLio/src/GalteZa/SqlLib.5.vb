@@ -25,7 +25,6 @@ Partial Public Class SqlLib
     Private dtLastFileStats As DataTable
     Public Event SQLExecutionProgress As SQLExecutionProgressEventHandler
 
-
     Public Sub New()
         CancelRequested = False
         EnableSmartAzureSyntaxFilter = True

@@ -24,7 +24,6 @@ Partial Public Class SqlLib
     Private _DatabaseObjectsChecksumLast As Long
 
 
-
 #Region "LargeDataTable"
     ''' <summary>
     ''' Gets the size of the datatable in bytes.

@@ -571,7 +571,6 @@ Partial Public Class SqlLib
     Public Delegate Sub CancelRequestAcceptedEventHandler(ByVal FunctionName As String, ByVal CancelMessage As String)
 
 
-
     Public Enum Connection_Status_Enum As Integer
         Connection_Status_Init = 0
         Connection_Status_Unknown = 1

@@ -3,7 +3,6 @@ Imports QuadeLio.GalteZa
 Namespace GalteZa.Common
 Partial Public Class DLProjectWrapper
 
-
     Public Property myLogger As DLLogger
 
     ''' <summary>
