@@ -70,7 +70,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub DefaultColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DefaultColorToolStripMenuItem.Click
+    Private Sub DefaultColorToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DefaultColorToolStripMenuItem.Click, mnuHighlightSelectedSource.Click
         Dim oSelectedItems As ListView.SelectedListViewItemCollection = ListView1.SelectedItems
         Dim CurrentCell As ListViewItem.ListViewSubItem = Nothing
 

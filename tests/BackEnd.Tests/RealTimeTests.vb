@@ -94,12 +94,10 @@ Public Class RealTimeTests
         ProgramHost.CallPrivate(f, "btnEasyNavigate_Next_Click", Nothing, EventArgs.Empty)
         Assert.Equal(3, Selected())
 
-        ' Highlight "Hot" in the default colour as the menu does it (the parent item opens the
-        ' submenu, then Default colour), then navigate by that back colour.
+        ' Highlight "Hot" with Default colour, then navigate by that back colour.
         Try
             lv.Items(3).Selected = False
             lv.Items(0).Selected = True
-            DirectCast(ProgramHost.GetPrivate(f, "mnuHighlightSelectedSource"), ToolStripMenuItem).PerformClick()
             DirectCast(ProgramHost.GetPrivate(f, "DefaultColorToolStripMenuItem"), ToolStripMenuItem).PerformClick()
             ProgramHost.CallPrivate(f, "HighlightedToolStripMenuItem_Click", Nothing, EventArgs.Empty)
             Assert.Equal({True, False, True, False, True, False}, lv.Items.Cast(Of ListViewItem).Select(Function(i) i.BackColor.ToArgb = CInt(ProgramHost.AppSettings.Highlight_Color)).ToArray())
@@ -110,6 +108,28 @@ Public Class RealTimeTests
             Assert.Equal(4, Selected())
             ProgramHost.CallPrivate(f, "btnEasyNavigate_Prev_Click", Nothing, EventArgs.Empty)
             Assert.Equal(2, Selected())
+        Finally
+            mdlMain.SourceColor.Clear()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub HighlightSelectedSource_Click_TogglesTheSourcesHighlightColour()
+        Dim f = FormAfterLastRow(MySQL)
+        For Each s In {"Hot", "Cold", "Hot"}
+            ProgramHost.AddLog(MySQL, s, "row", 1)
+        Next
+        Assert.True(Poll(f))
+        Dim lv = ListView(f)
+        Assert.NotEqual(IntPtr.Zero, lv.Handle)
+        Dim mnu = DirectCast(ProgramHost.GetPrivate(f, "mnuHighlightSelectedSource"), ToolStripMenuItem)
+        Dim Highlighted = Function() lv.Items.Cast(Of ListViewItem).Select(Function(i) i.BackColor.ToArgb = CInt(ProgramHost.AppSettings.Highlight_Color)).ToArray()
+        Try
+            lv.Items(0).Selected = True
+            mnu.PerformClick()
+            Assert.Equal({True, False, True}, Highlighted())
+            mnu.PerformClick()
+            Assert.Equal({False, False, False}, Highlighted())
         Finally
             mdlMain.SourceColor.Clear()
         End Try

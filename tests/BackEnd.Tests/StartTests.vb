@@ -19,6 +19,8 @@ Public Class StartTests
     <Theory, MemberData(NameOf(TestDb.ServerTypes), MemberType:=GetType(TestDb))>
     Public Sub LoadSQLSettings_FindsTheLogTable_AndNotOnAnEmptyDatabase(serverType As SQLLibConnectionSettings.Server_Type_Enum)
         ProgramHost.FreshLogTable(serverType)
+        ' Disposing a main form clears SqlConn; the program starts with a new one.
+        mdlMain.SqlConn = New SqlLib(New DLLogger)
         SaveConnection(serverType, TestDb.Database)
         Assert.True(mdlMain.LoadSQLSettings())
         Assert.Equal(TestDb.DefaultPort(serverType), mdlMain.SqlConn.Settings.Server_Port)
