@@ -128,7 +128,7 @@ Public Class ExplorerTests
     <InlineData("Alpha [12]", "Alpha")>
     <InlineData("Job [nightly]", "Job [nightly]")>
     Public Sub StripNumOfItemsFromNodeText_StripsTheItemCount_AndKeepsOtherBrackets(sText As String, sExpected As String)
-        Assert.Equal(sExpected, ProgramHost.CallPrivate(ProgramHost.NewMainForm(), "_StripNumOfItemsFromNodeText", sText))
+        Assert.Equal(sExpected, ProgramHost.CallPrivate(New frmMain, "_StripNumOfItemsFromNodeText", sText))
     End Sub
 
 End Class

@@ -49,17 +49,7 @@ Friend Module ProgramHost
     ''' <summary>A main form on the test database, not shown.</summary>
     Public Function NewMainForm(serverType As SQLLibConnectionSettings.Server_Type_Enum) As frmMain
         UseDatabase(serverType)
-        Return NewMainForm()
-    End Function
-
-    ''' <summary>
-    ''' A main form that is never finalized: its Dispose clears mdlMain.SqlConn, which the finalizer
-    ''' thread would do in the middle of a later test.
-    ''' </summary>
-    Public Function NewMainForm() As frmMain
-        Dim f As New frmMain
-        GC.SuppressFinalize(f)
-        Return f
+        Return New frmMain
     End Function
 
     ''' <summary>Calls a member of the form, private ones included.</summary>
