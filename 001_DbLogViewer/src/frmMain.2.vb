@@ -476,6 +476,7 @@ Partial Public Class frmMain
             LoadTimer.Stop()
             MyLogger.WriteToLog("TOA: Render complete after " & LoadTimer.ElapsedMilliseconds & "ms", GalteZa.DLLogger.LogSeverity_Enum.Debug, "LoadOnlineResources")
 
+            webClient.Dispose()
             webClient = Nothing
         Catch ex As Exception
             ReportError(ex, "", GalteZa.DLLogger.LogSeverity_Enum.Error, False, Nothing)
@@ -519,10 +520,20 @@ Partial Public Class frmMain
             origIcon = formOriginalIcon.Clone
         End If
 
-        Dim bmp As Bitmap = embedNumberInIcon(numAlerts, origIcon.ToBitmap, Nothing, Nothing, Nothing)
+        Dim oldIcon As Icon = Me.Icon
+        Dim srcBmp As Bitmap = origIcon.ToBitmap
+        Dim bmp As Bitmap = embedNumberInIcon(numAlerts, srcBmp, Nothing, Nothing, Nothing)
         Me.Icon = Icon.FromHandle(bmp.GetHicon)
         ' The tray icon mirrors the form icon, including the badge.
         NotifyIcon1.Icon = Me.Icon
+        ' The bitmaps, the clone and a badge icon of an earlier call are no longer used. The
+        ' form's first icon is left alone.
+        srcBmp.Dispose()
+        bmp.Dispose()
+        If origIcon IsNot oldIcon Then
+            origIcon.Dispose()
+            If oldIcon IsNot formOriginalIcon Then oldIcon.Dispose()
+        End If
     End Sub
 
     ''' <summary>

@@ -360,9 +360,9 @@ Partial Public Class frmMain
 
                     End If
 
-                    If FocusOnSelectedSources = True Then
-                        tnSource.Parent.EnsureVisible()
-                        tnSource.Parent.Expand()
+                    If FocusOnSelectedSources = True AndAlso thisNode.Length > 0 Then
+                        thisNode(0).EnsureVisible()
+                        thisNode(0).Expand()
                     End If
 
                 End If

@@ -300,7 +300,7 @@ Module mdlMain
             lCutEnd = InStr(lCutStart, result, SectionEnd)
 
             If (RemoveExtraLines And
-              (Mid(result, lCutStart + Len(SectionEnd) + 1, 1)) = vbCr) Then iExtra = 1
+              (Mid(result, lCutEnd + Len(SectionEnd), 1)) = vbCr) Then iExtra = 1
 
             If lCutEnd > lCutStart Then
                 result = result.Remove(lCutStart - 1, lCutEnd - lCutStart + Len(SectionEnd) + iExtra)

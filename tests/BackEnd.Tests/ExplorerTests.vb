@@ -102,6 +102,21 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub SelectingASourceWithNoRowsInTheWindow_OpensItEmpty()
+        Dim serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL
+        ProgramHost.FreshLogTable(serverType)
+        ProgramHost.AddLog(serverType, Nothing, "no source", 3)
+        Dim f = ProgramHost.NewMainForm(serverType)
+        ProgramHost.CallPrivate(f, "RefreshListToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Dim tv = Tree(f)
+        Dim hTree = tv.Handle
+
+        tv.SelectedNode = tv.Nodes.Find("Error: NULL Source/s", True)(0)
+        Assert.Equal("Error: NULL Source/s [0 Items]", tv.SelectedNode.Text)
+        Assert.True(tv.SelectedNode.IsExpanded)
+    End Sub
+
+    <Fact>
     Public Sub OnAMessage_CopyTakesItsText_AndSearchThisSourceOpensTheSearchTabOnItsSource()
         Dim serverType = SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL
         ProgramHost.FreshLogTable(serverType)
