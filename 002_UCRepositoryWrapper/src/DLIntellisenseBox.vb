@@ -132,7 +132,7 @@ Public Class DLIntellisenseBox
                             End If
                         End If
 
-                        If (LoadOK) Then
+                        If (LoadOK) And nbOfItemsInserted < showNoMoreThan Then
                             ' add value as there is no filter
                             .Items.Add(value.key, value.Value)
                             nbOfItemsInserted += 1
@@ -269,8 +269,8 @@ Public Class DLIntellisenseBox
 
         If (e.KeyCode = Windows.Forms.Keys.Enter) Then
 
-            If (lastSelectedValue <> "") Then
-                ' Setting Text raises TextChanged, which opens the box again, so the Hide below
+            If (lastSelectedValue <> "") And Me.Visible Then
+                ' Only a choice shown in the open box is taken. Setting Text raises TextChanged, which opens the box again, so the Hide below
                 ' must stay after this.
                 __textBoxHost.Text = Me.lastSelectedValue
                 __textBoxHost.SelectionStart = __textBoxHost.TextLength

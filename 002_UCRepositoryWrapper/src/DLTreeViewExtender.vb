@@ -209,7 +209,7 @@ Partial Public Class DLTreeViewExtender
     Private Sub unHighlightNode(theNode As TreeNode)
         Try
             'clear highlighting if BackColor = highlight
-            If theNode.Tag IsNot Nothing Then
+            If theNode.Tag IsNot Nothing Or Not HighlightUseTag Then
                 If HighlightUseTag Then
                     If theNode.Tag.ToString.Contains("/hl/") Then
                         theNode.BackColor = Me.BackColor
@@ -485,6 +485,8 @@ Partial Public Class DLTreeViewExtender
     End Sub
 
     Private Sub _swTimer_Tick(sender As Object, e As System.EventArgs) Handles _swTimer.Tick
+        ' One drag per press: the drag loop takes the MouseUp that would stop the timer.
+        TimerTickEnd()
         _DraggedNodeOriginalBackColor = Me.SelectedNode.BackColor
         _DraggedNode = Me.SelectedNode
         ' The dragged data is a clone of the selected node. The original stays in the tree, and

@@ -319,6 +319,7 @@ Public Class MasterBrowseList
             ReportError(ex, "MBL.CheckServerPort", GalteZa.DLLogger.LogSeverity_Enum.LogSeverity_Warning)
             CheckServerPort = False
         Finally
+            If myTCP IsNot Nothing Then myTCP.Close()
             myTCP = Nothing
         End Try
     End Function

@@ -453,14 +453,14 @@ Partial Public Class UCRepository
                 Exit Sub
             End If
         Else
-            ' RunWorkerAsync throws if Thread_DTLoader is still busy, so FillTree must not be
-            ' re-entered while a previous asynchronous load is running. Clearing DTIsReady on a
-            ' forced reload marks the tables as stale until the loader finishes.
+            ' A load still running when FillTree is entered again is not started a second time.
+            ' Clearing DTIsReady on a forced reload marks the tables as stale until the loader
+            ' finishes.
             If AsyncLoad Then
                 If forceReload Then
                     DTIsReady = False
                 End If
-                Thread_DTLoader.RunWorkerAsync()
+                If Not Thread_DTLoader.IsBusy Then Thread_DTLoader.RunWorkerAsync()
             Else
                 LoadDataTables(forceReload)
             End If
@@ -597,11 +597,11 @@ Partial Public Class UCRepository
                             End While
                             g += 1
                         End While
-                        If UseDynamicFonts Then
+                        If UseDynamicFonts And maxFontSize > 0 Then
                             ' Row height follows the largest group font, for example 16 * 1.6 =
-                            ' 25.6, which CInt rounds to 26. Without dynamic fonts it is twice the
-                            ' tree font, so 12 gives 24. The bold font of the "<All>" node is not
-                            ' counted.
+                            ' 25.6, which CInt rounds to 26. Without dynamic fonts, or without
+                            ' groups, it is twice the tree font, so 12 gives 24. The bold font of
+                            ' the "<All>" node is not counted.
                             .ItemHeight = CInt(maxFontSize * 1.6)
                         Else
                             .ItemHeight = CInt(.Font.Size * 2)

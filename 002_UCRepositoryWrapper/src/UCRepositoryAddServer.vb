@@ -139,6 +139,8 @@ Public Class UCRepositoryAddServer
         If txtServerName.Text = "NewServer0001" Then
             AlignDescriptionToServerName = True
         End If
+        ' A logical name the user typed is kept: only typing sets Modified.
+        If txtServerName.Modified Then AlignDescriptionToServerName = False
         'Check the server name we have been passed is not simply blank.
         If Not serverName = "" And AlignDescriptionToServerName Then
             txtServerName.Text = serverName

@@ -41,6 +41,39 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub DLIntellisenseBox_EnterWithTheBoxHidden_KeepsTheTypedText()
+        Using f As New Form
+            Dim tb As New TextBox
+            Dim box As New DLIntellisenseBox With {.TextBoxHost = tb}
+            f.Controls.Add(tb)
+            f.Controls.Add(box)
+            f.Show()
+            box.PopulateValuesBySimpleList(New List(Of String) From {"Banana", "Apple"})
+            box.lastSelectedValue = "Banana" ' as hovering an item left it
+
+            tb.Text = "zzz"
+            Assert.False(box.Visible)
+            ProgramHost.CallPrivate(box, "__textBoxHost_KeyDown", tb, New KeyEventArgs(Keys.Enter))
+
+            Assert.Equal("zzz", tb.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DLThreading_LVAddRemoveItem_AddsAnItem_AndIgnoresNothing()
+        Using f As New Form
+            Dim lv As New ListView With {.View = View.Details, .Dock = DockStyle.Fill}
+            lv.Columns.Add("Message", 200)
+            f.Controls.Add(lv)
+            f.Show()
+            Dim dlt As New UCRepositoryWrapper.GalteZa.DLThreading With {.boundListView = lv}
+            dlt.LVAddRemoveItem(New ListViewItem("one"), True)
+            dlt.LVAddRemoveItem(Nothing, True)
+            Assert.Equal(1, lv.Items.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DLAlphaButton_APressAndRelease_RaisesButtonClickOnce()
         Dim btn As New DLAlphaButton With {.Size = New Drawing.Size(80, 24)}
         Dim iClicks As Integer = 0

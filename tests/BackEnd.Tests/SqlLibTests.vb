@@ -31,6 +31,45 @@ Public Class SqlLibTests
         db.ExecuteCommand("DROP TABLE " & sTable)
     End Sub
 
+    <Fact>
+    Public Sub OpenDataTableOnAllDatabases_OneAtATime_LeavesTheConnectionOnItsOwnDatabase()
+        Dim db = TestDb.Connect(SQLLibConnectionSettings.Server_Type_Enum.MySQL)
+        Dim dt = db.OpenDataTableOnAllDatabases("SELECT DATABASE() AS db", False)
+        Assert.Contains(TestDb.EmptyDatabase, From r As DataRow In dt.Rows Select CStr(r("db")))
+        Assert.Equal(TestDb.Database, db.Settings.Database)
+        Assert.Equal(TestDb.Database, CStr(db.ExecuteCommand_GetSingleResult("SELECT DATABASE()")))
+    End Sub
+
+    <Fact>
+    Public Sub Multiplier_OpenDataTable_OnItsThreads_KeepsTheCallersThrowChoice()
+        Dim m As New SQLLibMultiplier(New DLLogger)
+        m.SQLLibCollection.Add(TestDb.Connect(SQLLibConnectionSettings.Server_Type_Enum.MySQL))
+        m.SQLLibCollection.Add(TestDb.Connect(SQLLibConnectionSettings.Server_Type_Enum.MySQL))
+        Assert.Equal(2, m.OpenDataTable("SELECT 1 AS x").Rows.Count)
+        Assert.ThrowsAny(Of Exception)(Function() m.OpenDataTable("SELECT * FROM no_such_table", "", -1, True))
+    End Sub
+
+    <Fact>
+    Public Sub RowsAndTypesAsSQL_DoNotDependOnTheCulture_AndTextOfAnyLengthHasAType()
+        Dim db As New SqlLib(New DLLogger)
+        Dim dt As New DataTable
+        dt.Columns.Add("d", GetType(Date))
+        dt.Columns.Add("n", GetType(Decimal))
+        dt.Rows.Add(New Date(2020, 1, 2, 3, 4, 5), 1.5D)
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim sValues = db.getDataRowValues(dt.Rows(0))
+            Assert.Contains("2020/1/2 03:04:05", sValues)
+            Assert.EndsWith("1.5", sValues)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+
+        Assert.Equal(50, db.ConvertDataTableTypeToSQLTypeAndSize("String", 50).DataLength)
+        Assert.Equal(-1, db.ConvertDataTableTypeToSQLTypeAndSize("String", -1).DataLength)
+    End Sub
+
 End Class
 
 Public Class SqlLibScriptTests

@@ -52,7 +52,7 @@ Public Class DLRegistry
                 .WriteToLog(Now & " - " & ex.Message & " [source:SqlLib] " & MoreInfo, Severity, "")
             End With
         Else
-            Console.WriteLine(Now & " - " & ex.Message & " [source:SqlLib] " & MoreInfo, Severity.ToString)
+            Console.WriteLine("{0} - {1} [source:SqlLib] {2} {3}", Now, ex.Message, MoreInfo, Severity.ToString)
         End If
 
         _LastException = ex
@@ -144,7 +144,10 @@ Public Class DLRegistry
             allKeys = Registry.LocalMachine.OpenSubKey(GetKeyName(False))
         End If
 
+        ' A key not written yet has no children.
+        If allKeys Is Nothing Then Return result
         Dim linkKeys() As String = allKeys.GetSubKeyNames
+        allKeys.Close()
 
         ' An empty array gives UBound -1, so the loop is skipped.
         For x As Integer = 0 To UBound(linkKeys)

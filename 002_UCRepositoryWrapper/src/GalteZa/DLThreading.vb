@@ -98,6 +98,7 @@ Public Class DLThreading
                     If ActiveThread IsNot Nothing Then ActiveThread.Abort()
                 Next
             End If
+            KillAllActiveThreads = True
         Catch ex As Exception
             ReportError(ex, "KillAllActiveThreads", DLLogger.LogSeverity_Enum.LogSeverity_Error, False, Nothing)
         End Try
@@ -195,7 +196,7 @@ Public Class DLThreading
     ''' <param name="bIsAdd">Is it an add or remove?  Valid entries: 1/True for add, 0/false for remove.</param>
     ''' <remarks>As a best practice, always use hostForm IfNot Me.InvokeRequired Then me.listView.whatPart=whatReplacementValue else host.invoke(AddressOf UpdateUI, Me.listView, whatPart, whatReplacementValue)</remarks>
     Sub LVAddRemoveItem(ByVal TheItem As ListViewItem, ByVal bIsAdd As Boolean)
-        If Me.boundListView Is Nothing Then
+        If Me.boundListView Is Nothing Or TheItem Is Nothing Then
             Exit Sub
         End If
         ' Touches the control directly, so this must run on the UI thread.

@@ -117,6 +117,10 @@ Public Class SQLLibMultiplier
     ''' </summary>
     Private _RequestQueue As New Queue(Of Integer)
     Private _SqlText As String
+    Private _ReturnTableName As String
+    Private _QueryTimeOut As Integer
+    Private _ThrowException As Boolean
+    Private _ThreadException As Exception
 
     ''' <summary>
     ''' Holds one result slot per server, indexed by collection position. Merged output therefore
@@ -127,14 +131,19 @@ Public Class SQLLibMultiplier
     Private dtConnectionStatus As DataTable = Nothing
 #Region "Thread Callback Methods"
     Private Sub OpenDataTableThread()
-        Dim i As Integer = _RequestQueue.Dequeue()
+        Dim i As Integer = _DequeueRequest()
         DTArray(i) = New DataTable
-        DTArray(i) = _SQLLibCollection(i).OpenDataTable(_SqlText, "", -1, False)
+        Try
+            DTArray(i) = _SQLLibCollection(i).OpenDataTable(_SqlText, _ReturnTableName, _QueryTimeOut, _ThrowException)
+        Catch ex As Exception
+            ' Thrown again on the calling thread once every thread is done.
+            _ThreadException = ex
+        End Try
         Console.WriteLine("ThreadInfo: DTArray(" & i.ToString & ") ready")
     End Sub
 
     Private Sub _GetMemoryInfoThread()
-        Dim i As Integer = _RequestQueue.Dequeue()
+        Dim i As Integer = _DequeueRequest()
         ' AsyncConnection is left False on this server's settings after the call.
         _SQLLibCollection(i).Settings.AsyncConnection = False
         DTArray(i) = New DataTable
@@ -143,7 +152,7 @@ Public Class SQLLibMultiplier
 #End Region
 #Region "Open Multiple"
     Private Sub _openConnectionThreadQueue()
-        Dim i As Integer = _RequestQueue.Dequeue()
+        Dim i As Integer = _DequeueRequest()
         _SQLLibCollection(i).ValidateConnectionStatus()
     End Sub
 
@@ -193,6 +202,14 @@ Public Class SQLLibMultiplier
     Private Sub _InitDTArray()
         ReDim DTArray(_SQLLibCollection.Count - 1)
     End Sub
+    ''' <summary>
+    ''' Worker threads take their index here one at a time, as Queue is not safe for threads.
+    ''' </summary>
+    Private Function _DequeueRequest() As Integer
+        SyncLock _RequestQueue
+            Return _RequestQueue.Dequeue()
+        End SyncLock
+    End Function
 
     Private Sub _InitDTArray(ByVal dataCols As DataColumnCollection)
         ReDim DTArray(_SQLLibCollection.Count - 1)
@@ -271,6 +288,8 @@ Public Class SQLLibMultiplier
             If DestinationObjectExists = True And (CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.Skip Or CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.RaiseError) Then
                 WriteDebug("Desination already exists: " & CopyObjectParameters.DestinationObjectName, DLLogger.LogSeverity_Enum.LogSeverity_Warning)
                 bcp = Nothing
+                mydr.Close()
+                mySqlCon.Close()
                 myCmdSource = Nothing
                 mySqlCon = Nothing
                 If CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.RaiseError Then
@@ -333,17 +352,20 @@ Public Class SQLLibMultiplier
             Try
 
                 bcp.WriteToServer(mydr)
+                Stats.CopyOk = True
             Catch ex As Exception
                 WriteDebug(ex.Message, DLLogger.LogSeverity_Enum.LogSeverity_Error)
                 Return Stats
             Finally
                 bcp.Close()
+                mydr.Close()
+                mySqlCon.Close()
                 mydr = Nothing
                 myCmdSource = Nothing
                 mySqlCon = Nothing
             End Try
         End If
-
+        Return Stats
 
     End Function
     Private Function _copyObjectTableBulkCopy(ByVal CopyObjectParameters As StructCopyObjectParameters) As SQLLibMultiplier.StructCopyStats
@@ -378,6 +400,8 @@ Public Class SQLLibMultiplier
             If DestinationObjectExists = True And (CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.Skip Or CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.RaiseError) Then
                 WriteDebug("Desination already exists: " & CopyObjectParameters.DestinationObjectName, DLLogger.LogSeverity_Enum.LogSeverity_Warning)
                 bcp = Nothing
+                mydr.Close()
+                mySqlCon.Close()
                 myCmdSource = Nothing
                 mySqlCon = Nothing
                 If CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.RaiseError Then
@@ -437,21 +461,24 @@ Public Class SQLLibMultiplier
             Me.WriteDebug("Copying from " & _SQLLibCollection.Item(CopyObjectParameters.SourceServerCollectionIndex).Settings.Server_Address & "." & _SQLLibCollection.Item(CopyObjectParameters.SourceServerCollectionIndex).Settings.Database & "." & CopyObjectParameters.SourceObjectNameOrQuery & " to: " & _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).Settings.Server_Address & "." & _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).Settings.Database & "." & CopyObjectParameters.DestinationObjectName, DLLogger.LogSeverity_Enum.LogSeverity_Information)
             sw.Start()
             ' A failed WriteToServer is logged and returns default stats instead of throwing.
-            ' Finally closes the bulk copy either way.
+            ' Finally closes the bulk copy, the reader and the source connection either way.
             Try
 
                 bcp.WriteToServer(mydr)
+                Stats.CopyOk = True
             Catch ex As Exception
                 WriteDebug(ex.Message, DLLogger.LogSeverity_Enum.LogSeverity_Error)
                 Return Stats
             Finally
                 bcp.Close()
+                mydr.Close()
+                mySqlCon.Close()
                 mydr = Nothing
                 myCmdSource = Nothing
                 mySqlCon = Nothing
             End Try
         End If
-
+        Return Stats
 
     End Function
     Public Function CopyObjectBetweenServers(ByVal CopyObjectParameters As StructCopyObjectParameters) As SQLLibMultiplier.StructCopyStats
@@ -485,7 +512,7 @@ Public Class SQLLibMultiplier
         End If
 
         If CopyObjectParameters.ObjectType = SqlLib.EnumDatabaseObjectInternalType.USER_TABLE And CopyObjectParameters.CopyMethod = EnumCopyMethod.TwoDataTables Then
-            Stats = Me._copyObjectTableBulkCopy(CopyObjectParameters)
+            Stats = Me._copyObjectTableTwoDataTables(CopyObjectParameters)
         End If
 
         ' RowsCopied is the source row count from GetRowCountOf, not a count of rows actually
@@ -598,9 +625,13 @@ Public Class SQLLibMultiplier
                     DTArray(i) = .Item(i).OpenDataTable(SQLText, ReturnTableName, QueryTimeOut, ThrowException)
                 Next
             Else
-                ' Thread callbacks take no argument, so the query is passed through this field. It
-                ' must be set before the threads start.
+                ' Thread callbacks take no argument, so the query and its options are passed
+                ' through these fields. They must be set before the threads start.
                 _SqlText = SQLText
+                _ReturnTableName = ReturnTableName
+                _QueryTimeOut = QueryTimeOut
+                _ThrowException = ThrowException
+                _ThreadException = Nothing
                 Dim HWThread(.Count - 1) As Thread
                 Dim bDoneAllRequests As Boolean = True
                 _InitNewQueue()
@@ -615,6 +646,7 @@ Public Class SQLLibMultiplier
                 For i = 0 To HWThread.Count - 1
                     HWThread(i) = Nothing
                 Next
+                If _ThreadException IsNot Nothing Then Throw _ThreadException
             End If
             For i = 0 To .Count - 1
                 If DTArray(i) IsNot Nothing Then
@@ -758,7 +790,7 @@ Public Class SQLLibMultiplier
     ''' Each thread builds a one-row table for its own index through the synchronous version.
     ''' </summary>
     Private Sub getSQLServerVersionThread()
-        Dim i As Integer = _RequestQueue.Dequeue()
+        Dim i As Integer = _DequeueRequest()
         DTArray(i) = getSQLServerVersionSync(i)
         Console.WriteLine("ThreadInfo: DTArray(" & i.ToString & ") ready")
     End Sub
@@ -803,8 +835,11 @@ Public Class SQLLibMultiplier
 
     Private Sub ValidateConnectionStatusThread()
         Dim drStatus As DataRow
-        Dim i As Integer = _RequestQueue.Dequeue()
-        drStatus = dtConnectionStatus.NewRow
+        Dim i As Integer = _DequeueRequest()
+        ' DataTable is not safe for threads: rows are made and added one thread at a time.
+        SyncLock dtConnectionStatus
+            drStatus = dtConnectionStatus.NewRow
+        End SyncLock
 
         With _SQLLibCollection.Item(i)
             ' The 5 second connection timeout stays on each server's settings after this check.
@@ -813,7 +848,9 @@ Public Class SQLLibMultiplier
             drStatus.Item("StatusEnum") = .ValidateConnectionStatusAsync
             drStatus.Item("Status") = .LastConnectionStatusString
         End With
-        dtConnectionStatus.Rows.Add(drStatus)
+        SyncLock dtConnectionStatus
+            dtConnectionStatus.Rows.Add(drStatus)
+        End SyncLock
         Console.WriteLine("ThreadInfo: DTArray(" & i.ToString & ") ready")
     End Sub
 

@@ -522,7 +522,7 @@ Namespace GalteZa
                 Case "Int64"
                     stSQLType = "BIGINT"
                     If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_Oracle Then
-                        stSQLType = "NUMBER(10)"
+                        stSQLType = "NUMBER(19)"
                     End If
                 Case "Int32"
                     stSQLType = "INT"
@@ -587,7 +587,7 @@ Namespace GalteZa
                 Case "Byte"
                     stSQLType = "TINYINT"
                     If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_Oracle Then
-                        stSQLType = "NUMBER(1)"
+                        stSQLType = "NUMBER(3)"
                     End If
                 Case "Guid"
                     stSQLType = "UNIQUEIDENTIFIER"
@@ -634,13 +634,13 @@ Namespace GalteZa
 
             Dim s As String = ConvertDataTableTypeToSQL(stDTType, MaxLength)
 
-            ' "NUMBER(10)" gives DataType NUMBER and DataLength 10. A type without parentheses
-            ' gets DataLength -1.
+            ' "NUMBER(10)" gives DataType NUMBER and DataLength 10. A type without parentheses,
+            ' or with (max), gets DataLength -1.
             Dim start As Integer = s.IndexOf("(")
             If start > 0 Then
                 myResult.DataType = Trim(Left(s, start))
                 Dim [end] As Integer = s.IndexOf(")")
-                If [end] > 0 And [end] > start Then
+                If [end] > 0 And [end] > start AndAlso IsNumeric(s.Substring(start + 1, [end] - start - 1)) Then
                     myResult.DataLength = CInt(s.Substring(start + 1, [end] - start - 1))
                 Else
                     myResult.DataLength = -1

@@ -57,12 +57,12 @@ Namespace GalteZa
                     vals &= wrapString(dr.Item(i).ToString)
                 ElseIf dr.Item(i).GetType Is Type.GetType("System.DateTime") Then
                     Dim tempDT As Date = dr.Item(i)
-                    vals &= wrapString(Format(tempDT, "yyyy/M/d HH:mm:ss"))
+                    vals &= wrapString(tempDT.ToString("yyyy/M/d HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
                 ElseIf dr.Item(i).GetType Is Type.GetType("System.Guid") Then
                     vals &= wrapString(dr.Item(i).ToString)
                 Else
                     If dr.Item(i).ToString <> "" Or Not emptyNumberAsNull Then
-                        vals &= dr.Item(i).ToString
+                        vals &= Convert.ToString(dr.Item(i), Globalization.CultureInfo.InvariantCulture)
                     Else
                         vals &= "null"
                     End If
@@ -362,6 +362,7 @@ TryAgain:
                         bUseUNION = False
                         GoTo TryAgain
                     End If
+                    Throw
                 End Try
             End If
             Return dt
@@ -373,6 +374,7 @@ TryAgain:
         Public Function OpenDataTableOnAllDatabases(ByVal InSql As String, Optional ByVal bUseUNION As Boolean = True, Optional ThrowException As Boolean = False) As DataTable
             Dim returnDT As DataTable
             Dim localSQL As String = ""
+            Dim sDatabase As String = Me.Settings.Database
             returnDT = Nothing
             Try
                 If bUseUNION Then
@@ -397,6 +399,12 @@ TryAgain:
             Catch ex As System.Exception
                 ReportError(ex, "", DLLogger.LogSeverity_Enum.LogSeverity_Error)
                 If ThrowException Then Throw
+            Finally
+                ' Each database was visited through the settings; the caller's database is put back.
+                If Me.Settings.Database <> sDatabase Then
+                    Me.Settings.Database = sDatabase
+                    _ConnectionString = BuildConnectionString(True, EnumSQLServerConnectionStringProvider.ProviderDotNet)
+                End If
             End Try
             Return returnDT
         End Function
@@ -417,6 +425,7 @@ TryAgain:
                 Else
                     changed = True
                     Cache.DatabaseObjectsChecksumSet(WhichDatabase)
+                    _DatabaseObjectsChecksumLast = cs
                 End If
             End If
             Return changed

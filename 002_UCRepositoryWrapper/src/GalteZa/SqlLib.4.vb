@@ -127,7 +127,7 @@ Partial Public Class SqlLib
     CLR_STORED_PROCEDURE=2048
     PLAN_GUIDE=4096
     PRIMARY_KEY_CONSTRAINT=8192
-    RULE=8192
+    RULE=1
     REPLICATION_FILTER_PROCEDURE=16384
     SYSTEM_TABLE=32768
     SYNONYM=65536
@@ -750,9 +750,9 @@ Partial Public Class SqlLib
                 End If
 
                 ' If the database is still not found, the result is 0. Otherwise the value comes
-                ' from the second column.
+                ' from the second column of the newest row, as each read is merged in as a new row.
                 If drs.Length > 0 Then
-                    lChecksum = drs(0)(1)
+                    lChecksum = drs(drs.Length - 1)(1)
                 End If
                 Return lChecksum
 

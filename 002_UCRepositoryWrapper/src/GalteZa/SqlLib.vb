@@ -125,6 +125,9 @@ Partial Public Class SqlLib
                     Dim sVersion As String = ""
                     Dim i As Integer = 0
 
+                    If SQL_dt Is Nothing Then
+                        _SQLServerVersion = SQLServerVersion_Enum.Version_MYSQL_Unknown
+                    Else
                     With SQL_dt.Rows(0)
                         sVersion = .Item("@@VERSION")
 
@@ -153,6 +156,7 @@ Partial Public Class SqlLib
                         _SQLServerVersionString = sVersion
 
                     End With
+                    End If
 
                     ' ############################################################################################################
 
@@ -381,7 +385,7 @@ Partial Public Class SqlLib
         If MyLogger IsNot Nothing Then
             MyLogger.WriteToLog(msg & " " & MoreInfo, Severity, "")
         Else
-            Console.WriteLine(msg & " " & MoreInfo, Severity.ToString)
+            Console.WriteLine("{0} {1} {2}", msg, MoreInfo, Severity.ToString)
         End If
 
         _LastException = ex
@@ -393,7 +397,7 @@ Partial Public Class SqlLib
 
         Try
             For i = 0 To ThreadCollection.Count - 1
-                If ThreadCollection(i).ThreadState = ThreadState.Running Then
+                If ThreadCollection(i).IsAlive Then
                     Application.DoEvents()
                     ThreadCollection(i).Abort()
                     Application.DoEvents()

@@ -481,7 +481,7 @@ Public Class DLCommonFunctions
         If dataType Is GetType(Guid) Then
             RetVal = 36
         ElseIf dataType Is GetType(Boolean) Then
-            RetVal = 1
+            RetVal = Boolean.FalseString.Length
         ElseIf dataType Is GetType(Int16) Then
             Dim someValue As Int16 = Int16.MaxValue
             RetVal = someValue.ToString.Length
@@ -1077,10 +1077,10 @@ Public Class DLCommonFunctions
 
         'Check for invalid row/field delimiters
         If delims.Row Is Nothing Or delims.Row = "" Then
-            delims.Row = vbTab
+            delims.Row = vbCrLf
         End If
         If delims.Field Is Nothing Or delims.Field = "" Then
-            delims.Field = vbCrLf
+            delims.Field = vbTab
         End If
 
         delims.TextQualifier = TextQualifier
@@ -1212,13 +1212,14 @@ Public Class DLCommonFunctions
                                 RetVal.Columns.Add(Trim(colValue))
                             Catch ex As Exception
                                 ' Duplicate header names are recognised by the exception message
-                                ' text. The retry switches headersIncluded off on this instance,
-                                ' so later imports also run without headers. It reparses st as
-                                ' already trimmed, converted and terminated here.
+                                ' text. The retry runs with headersIncluded off, which is switched
+                                ' back on for later imports. It reparses st as already trimmed,
+                                ' converted and terminated here.
                                 If ex.Message.Contains("already belong") Then
                                     WriteDebug(colValue & " appears more than once, Re-running stringToDatatable without headers", DLLogger.LogSeverity_Enum.LogSeverity_Warning, "stringToDataTable")
                                     headersIncluded = False
                                     Dim bfDT As DataTable = stringToDataTable(st, True)
+                                    headersIncluded = True
                                     Return bfDT
                                 Else
                                     Throw ex
@@ -1247,12 +1248,11 @@ Public Class DLCommonFunctions
                             currentDataField = bDataTypes(col)
                             ' Columns start as Boolean and are only ever widened. Boolean gives
                             ' way to any other type, Int32 to Int64, and Int32 or Int64 to Double.
-                            ' A DateTime or Guid value replaces the current type. A later
-                            ' non-matching value in a Guid or DateTime column, or a true/false
-                            ' value in a non-Boolean column, turns the column into String. Once a
-                            ' column is String, only its length grows. Example: "1", "2",
-                            ' "3000000000", "x" give Int32, Int32, Int64, then String(19), where
-                            ' 19 is the text width of Int64.MaxValue.
+                            ' A later non-matching value in a Guid or DateTime column, or a
+                            ' true/false, date or Guid value in a column of another type, turns
+                            ' the column into String. Once a column is String, only its length
+                            ' grows. Example: "1", "2", "3000000000", "x" give Int32, Int32, Int64,
+                            ' then String(19), where 19 is the text width of Int64.MaxValue.
                             If currentDataField.DataType <> System.Type.GetType("System.String") Then
                                 tentativeDataType.DataType = guessDataType(colValue)
                                 If (tentativeDataType.DataType Is System.Type.GetType("System.Int32") _
@@ -1281,9 +1281,9 @@ Public Class DLCommonFunctions
                                     bDataTypes(col) = tentativeDataType
                                 ElseIf tentativeDataType.DataType Is System.Type.GetType("System.Int64") And currentDataField.DataType Is System.Type.GetType("System.Int32") Then 'An Int64 found after an Int32
                                     bDataTypes(col) = tentativeDataType
-                                ElseIf (tentativeDataType.DataType Is System.Type.GetType("System.DateTime")) Then
+                                ElseIf (tentativeDataType.DataType Is System.Type.GetType("System.DateTime")) And bDataTypes(col).DataType Is tentativeDataType.DataType Then
                                     bDataTypes(col) = tentativeDataType
-                                ElseIf (tentativeDataType.DataType Is System.Type.GetType("System.Guid")) Then
+                                ElseIf (tentativeDataType.DataType Is System.Type.GetType("System.Guid")) And bDataTypes(col).DataType Is tentativeDataType.DataType Then
                                     bDataTypes(col) = tentativeDataType
                                 ElseIf (tentativeDataType.DataType Is System.Type.GetType("System.Double") And (bDataTypes(col).DataType Is System.Type.GetType("System.Int32") Or bDataTypes(col).DataType Is System.Type.GetType("System.Int64"))) Then
                                     bDataTypes(col) = tentativeDataType
@@ -1301,7 +1301,7 @@ Public Class DLCommonFunctions
                                         tentativeDataType.DataLength = colValue.Length
                                     End If
                                     bDataTypes(col) = tentativeDataType
-                                ElseIf (tentativeDataType.DataType Is System.Type.GetType("System.Boolean") And bDataTypes(col).DataType IsNot System.Type.GetType("System.Boolean")) Then
+                                ElseIf (tentativeDataType.DataType Is System.Type.GetType("System.Boolean") Or tentativeDataType.DataType Is System.Type.GetType("System.DateTime") Or tentativeDataType.DataType Is System.Type.GetType("System.Guid")) And bDataTypes(col).DataType IsNot tentativeDataType.DataType Then
                                     tentativeDataType.DataType = System.Type.GetType("System.String")
                                     tentativeDataType.DataLength = maxStringLengthForDataType(bDataTypes(col).DataType)
                                     If tentativeDataType.DataLength < colValue.Length Then

@@ -275,16 +275,19 @@ Namespace GalteZa.Effects
 				'Copy from memory to array.
 				System.Runtime.InteropServices.Marshal.Copy(imgPtr_in, imgPixels_in, 0, imgByteCount_in)
 
-				' loop over the pixel bytes
-				For loopCounter = 0 To imgPixels_in.Length - 4 Step 3
+				' loop over the pixels of each row: iBpp bytes each, in B, G, R (, A) order, and the
+				' row padded up to the stride. Alpha is left as it is.
+				Dim iBpp As Integer = Image.GetPixelFormatSize(img.PixelFormat) \ 8
+				Dim iStride As Integer = Math.Abs(imgBitmapData_in.Stride)
+				For y = 0 To img.Height - 1
+				For loopCounter = y * iStride To y * iStride + (img.Width - 1) * iBpp Step iBpp
 
-					' The loop stops at Length - 4 so loopCounter + 3 stays inside the buffer.
-					Dim updatedColor As Byte() = ColorSetBrightnessARGB(imgPixels_in(loopCounter), imgPixels_in(loopCounter + 1), imgPixels_in(loopCounter + 2), imgPixels_in(loopCounter + 3), BrightnessBalancePercent, MinimumColor)
+					Dim updatedColor As Byte() = ColorSetBrightnessARGB(255, imgPixels_in(loopCounter + 2), imgPixels_in(loopCounter + 1), imgPixels_in(loopCounter), BrightnessBalancePercent, MinimumColor)
 
-					imgPixels_in(loopCounter) = updatedColor(0)
-					imgPixels_in(loopCounter + 1) = updatedColor(1)
-					imgPixels_in(loopCounter + 2) = updatedColor(2)
-					imgPixels_in(loopCounter + 3) = updatedColor(3)
+					imgPixels_in(loopCounter) = updatedColor(3)
+					imgPixels_in(loopCounter + 1) = updatedColor(2)
+					imgPixels_in(loopCounter + 2) = updatedColor(1)
+				Next
 				Next
 
 				'lock the blank bitmap
@@ -440,11 +443,16 @@ Namespace GalteZa.Effects
 				System.Runtime.InteropServices.Marshal.Copy(imgPtr2, imgPixels2, 0, imgByteCount2)
 
 				Dim imageLoopCounter As Integer
-				' Length - 4 keeps imageLoopCounter + 3 inside the buffer.
-				For imageLoopCounter = 0 To imgPixels1.Length - 4 Step 3
+				' Each row holds imgWidth pixels of iBpp bytes, in B, G, R (, A) order, padded up to
+				' the stride. The colour bytes are blended; img1's alpha is kept.
+				Dim iBpp As Integer = Image.GetPixelFormatSize(img1.PixelFormat) \ 8
+				Dim iStride As Integer = Math.Abs(imgBitmapData1.Stride)
+				For y = 0 To imgHeight - 1
+				For imageLoopCounter = y * iStride To y * iStride + (imgWidth - 1) * iBpp Step iBpp
+					imgPixels1(imageLoopCounter) = CalcColorDiff(imgPixels1(imageLoopCounter), imgPixels2(imageLoopCounter), Balance)
 					imgPixels1(imageLoopCounter + 1) = CalcColorDiff(imgPixels1(imageLoopCounter + 1), imgPixels2(imageLoopCounter + 1), Balance)
 					imgPixels1(imageLoopCounter + 2) = CalcColorDiff(imgPixels1(imageLoopCounter + 2), imgPixels2(imageLoopCounter + 2), Balance)
-					imgPixels1(imageLoopCounter + 3) = CalcColorDiff(imgPixels1(imageLoopCounter + 3), imgPixels2(imageLoopCounter + 3), Balance)
+				Next
 				Next
 
 				'lock the blank bitmap
@@ -553,21 +561,25 @@ Namespace GalteZa.Effects
 					newcolor = Color.FromArgb(255, R, G, B)
 
 					If (keepTransparentColor) And (diffcolor1 = transparentColor) Then
-						Debugger.Break()
+						retimage.SetPixel(widthCounter, heightCounter, transparentColor)
 					Else
 						retimage.SetPixel(widthCounter, heightCounter, newcolor)
 					End If
 				Next
 			Next
 			If keepTransparentColor Then
-				retimage.MakeTransparent()
+				retimage.MakeTransparent(transparentColor)
 			End If
 			Return retimage
 		End Function
 
 		Private Function AddOrSubstractToGivenRange(ByVal Number As Integer, ByVal AddSubs As Integer, ByVal MinRange As Integer, ByVal MaxRange As Integer) As Integer
-			If Number + AddSubs <= MaxRange Then Number = Number + AddSubs
-			If Number - AddSubs <= MinRange Then Number = Number - AddSubs
+			' Adds when the result stays in range, else subtracts when that stays in range.
+			If Number + AddSubs <= MaxRange And Number + AddSubs >= MinRange Then
+				Number = Number + AddSubs
+			ElseIf Number - AddSubs >= MinRange And Number - AddSubs <= MaxRange Then
+				Number = Number - AddSubs
+			End If
 			Return Number
 		End Function
 
@@ -1081,11 +1093,13 @@ Namespace GalteZa.Effects
 			Dim bytearray As New BitmapBytesRGB24(img1)
 			Dim helpCounter As Long = 0
 			bytearray.LockBitmap()
+			' Rows are padded, so each row starts at a multiple of the stride.
+			Dim iStride As Integer = bytearray.ImageBytes.Length \ img1.Height
 			For y = 0 To img1.Height - 1 Step gridStep
 				For x = 0 To img1.Width - 1 Step gridStep
 					For i = 0 To 2 'do it 3 times for RGB components
+						helpCounter = y * iStride + x * 3 + i
 						bytearray.ImageBytes(helpCounter) = 255 - bytearray.ImageBytes(helpCounter)
-						helpCounter = helpCounter + gridStep
 					Next
 				Next
 			Next
