@@ -283,6 +283,9 @@ Public Class DLLogger
                     ' The size check runs once per instance, on the first file write. Growth after
                     ' that is not checked.
                     If bFirstFileInit = True Then
+                        ' Cleared before the check, so an error that RecycleLog reports back
+                        ' through WriteToLog does not start the check again.
+                        bFirstFileInit = False
                         'Just started - make sure it's safe to write at the start of the program
                         If logFileSizeK() > logfileMaxSizeK Then
                             'Recycle log
@@ -290,7 +293,6 @@ Public Class DLLogger
                             RecycleLog()
 
                         End If
-                        bFirstFileInit = False
                     End If
 
 

@@ -400,6 +400,7 @@ Partial Public Class SqlLib
         If CancelRequested Then
             WriteDebug("Cancel Request Acceptect - ExportMemoryDataTableToServer", DLLogger.LogSeverity_Enum.LogSeverity_Warning, "ExportMemoryDataTableToServer")
             CancelRequested = False ' RESET THE FLAG! THIS IS VERY IMPORTANT
+            args.Abort = True
             RaiseEvent CancelRequestAccepted("BulkCopyProgressChanged", "Export has been cancelled after " & args.RowsCopied.ToString & " Row/s")
             sender = Nothing
             Return
@@ -440,6 +441,7 @@ Partial Public Class SqlLib
             MyLogger.WriteToLog(ex.Message.ToString, DLLogger.LogSeverity_Enum.LogSeverity_Error, "")
         Finally
             CmdNew = Nothing
+            If cnt IsNot Nothing Then cnt.Dispose()
             cnt = Nothing
         End Try
         Return rObj
@@ -473,6 +475,7 @@ Partial Public Class SqlLib
             MyLogger.WriteToLog(ex.Message.ToString, DLLogger.LogSeverity_Enum.LogSeverity_Error, "")
         Finally
             CmdNew = Nothing
+            If cnt IsNot Nothing Then cnt.Dispose()
             cnt = Nothing
         End Try
         Return rObj
@@ -497,6 +500,7 @@ Partial Public Class SqlLib
             Throw
         Finally
             CmdNew = Nothing
+            If cnt IsNot Nothing Then cnt.Dispose()
             cnt = Nothing
         End Try
     End Function
@@ -518,6 +522,7 @@ Partial Public Class SqlLib
             Return False
         Finally
             CmdNew = Nothing
+            If cnt IsNot Nothing Then cnt.Dispose()
             cnt = Nothing
         End Try
 
@@ -600,11 +605,12 @@ Partial Public Class SqlLib
             End While
 
             sw.Stop()
-            ' A connection that did open but took longer than the limit is returned as Nothing,
-            ' while the matching _async_cache field still holds it. For example, with a limit of
-            ' 30 seconds, an open that took 31 seconds counts as a timeout.
+            ' A connection that did open but took longer than the limit is closed and returned as
+            ' Nothing, while the matching _async_cache field still holds it, closed. For example,
+            ' with a limit of 30 seconds, an open that took 31 seconds counts as a timeout.
             If sw.ElapsedMilliseconds >= (ado_net_connection_timeout * 1000) Then
                 MyLogger.WriteToLog("OpenConnection aborted due to hard timeout limitation (overriding ado.net)", DLLogger.LogSeverity_Enum.LogSeverity_Warning, "")
+                If rConn IsNot Nothing Then rConn.Close()
                 rConn = Nothing
             End If
         Catch ex As Exception

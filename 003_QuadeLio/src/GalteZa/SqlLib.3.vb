@@ -367,7 +367,7 @@ Partial Public Class SqlLib
                     ' Classification works on message text, so a message worded differently falls
                     ' through to Unknown. Order matters: when a message contains more than one of
                     ' these texts, the earlier check wins.
-                    If Ex_SQL.Message.Contains("Cannot open database requested in login") Then
+                    If Ex_SQL.Message Like "*Cannot open database * requested by the login*" Then
                         _setConnectionStatus(SqlLib.Connection_Status_Enum.Connection_Status_InvalidDatabase)
 
                     ElseIf Ex_SQL.Message.Contains("The user is not associated with a trusted SQL Server") Then
@@ -507,9 +507,9 @@ Partial Public Class SqlLib
             ' The worker gets up to one more second to finish before the timeout decision.
             mythread.Join(1000)
             Application.DoEvents()
-            ' Only a worker still Running after the extra join is reported as Timeout. It is made
-            ' a background thread so that it cannot keep the process alive at exit.
-            If mythread.ThreadState = System.Threading.ThreadState.Running Then
+            ' Only a worker still Running or waiting after the extra join is reported as Timeout.
+            ' It is made a background thread so that it cannot keep the process alive at exit.
+            If mythread.ThreadState = System.Threading.ThreadState.Running Or mythread.ThreadState = System.Threading.ThreadState.WaitSleepJoin Then
                 mythread.IsBackground = True
                 mythread.Priority = ThreadPriority.Lowest
                 _setConnectionStatus(SqlLib.Connection_Status_Enum.Connection_Status_Timeout)

@@ -369,7 +369,7 @@ check_sql:
                         Dim R As IAsyncResult = tmpCommand.BeginExecuteReader()
                         Dim S As Stopwatch = Stopwatch.StartNew
 
-                        While Not R.IsCompleted And S.Elapsed.Seconds <= tmpCommand.CommandTimeout + 1
+                        While Not R.IsCompleted And (tmpCommand.CommandTimeout = 0 Or S.Elapsed.TotalSeconds <= tmpCommand.CommandTimeout + 1)
                             Application.DoEvents()
                             System.Threading.Thread.Sleep(50)
                         End While
@@ -496,7 +496,7 @@ check_sql:
                     Dim R As IAsyncResult = tmpCommand.BeginExecuteReader()
                     Dim S As Stopwatch = Stopwatch.StartNew
 
-                    While Not R.IsCompleted And S.Elapsed.Seconds <= tmpCommand.CommandTimeout + 1
+                    While Not R.IsCompleted And (tmpCommand.CommandTimeout = 0 Or S.Elapsed.TotalSeconds <= tmpCommand.CommandTimeout + 1)
                         Application.DoEvents()
                         System.Threading.Thread.Sleep(50)
                     End While
@@ -727,6 +727,7 @@ check_sql:
                     ' A separate connection per query lets the readers run at the same time
                     ' without MARS on a shared connection.
                     superConnection(L) = OpenConnectionAsync()
+                    If forceDatabaseName <> "" Then superConnection(L).ChangeDatabase(forceDatabaseName)
                     MyLogger.WriteToLog("Executing: " & SQLText(L), DLLogger.LogSeverity_Enum.LogSeverity_Verbose, "")
 
                     tmpCommand(L) = New SqlCommand(SQLText(L), superConnection(L))
@@ -734,6 +735,8 @@ check_sql:
 
                     If Settings.AsyncConnection = False Then
                         l_DataReader = tmpCommand(L).ExecuteReader()
+                        L_dt(L) = New DataTable
+                        L_dt(L).Load(l_DataReader)
 
                     Else
                         X(L) = tmpCommand(L).BeginExecuteReader
