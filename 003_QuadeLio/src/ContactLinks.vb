@@ -39,10 +39,11 @@ Public Class ContactLinks
     ''' </summary>
     Private Sub Exec(ByVal what As String)
         Try
-            Dim prc As New Process
-            prc.StartInfo.FileName = what
-            prc.StartInfo.WindowStyle = ProcessWindowStyle.Normal
-            prc.Start()
+            Using prc As New Process
+                prc.StartInfo.FileName = what
+                prc.StartInfo.WindowStyle = ProcessWindowStyle.Normal
+                prc.Start()
+            End Using
 
         Catch ex As Exception
             Console.WriteLine("Exec failed: " & ex.Message)

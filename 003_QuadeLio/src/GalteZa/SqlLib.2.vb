@@ -508,7 +508,7 @@ Partial Public Class SqlLib
 
 
         Else
-            Console.WriteLine(s & " " & MoreInfo, Severity.ToString)
+            Console.WriteLine(s & " " & MoreInfo & " " & Severity.ToString)
         End If
 
 

@@ -212,9 +212,10 @@ Partial Public Class SqlLib
         Dim sCurDBStatement As String = ""
 
         result = False
+        Dim sDatabase As String = Settings.Database
         For idb As Integer = 0 To Cache.DatabasesList(False, True).Rows.Count - 1
-            ' Settings.Database is switched for each database and stays set to the last one after
-            ' the loop. Duplicate names would make dict.Add throw. If there are no databases, the
+            ' Settings.Database is switched for each database and set back after the loop.
+            ' Duplicate names would make dict.Add throw. If there are no databases, the
             ' dictionary is empty.
             Settings.Database = CStr(Cache.DatabasesList(False, True).Rows(idb).Item("DBName"))
             ' Replace is case-sensitive here, so the placeholder must be written exactly as
@@ -223,6 +224,7 @@ Partial Public Class SqlLib
             result = Me.ExecuteCommand(sCurDBStatement)
             dict.Add(Settings.Database, result)
         Next
+        Settings.Database = sDatabase
         Return dict
     End Function
 
@@ -291,7 +293,7 @@ Partial Public Class SqlLib
                 _mySQLConnection = Nothing
             End Try
         End If
-        If returnScalar IsNot Nothing Then returnScalar.Close()
+        If TypeOf returnScalar Is IDataReader Then returnScalar.Close()
         Return result
     End Function
 
@@ -311,7 +313,7 @@ Partial Public Class SqlLib
         ' The configured statement is expected to contain the {object_name} and {database}
         ' placeholders.
         stSQL = Me.GetSQLStatementByType("sql_objectExists")
-        If stSQL = "" Then stSQL = "SELECT * FROM sysobjects WHERE name='%1'"
+        If stSQL = "" Then stSQL = "SELECT * FROM sysobjects WHERE name='{object_name}'"
 
         Try
             'oracle only!!!
@@ -441,7 +443,7 @@ Partial Public Class SqlLib
         Select Case stDTType
             Case "Int64"
                 sqlType = "BIGINT"
-                If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_Oracle Then sqlType = "NUMBER(10)"
+                If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_Oracle Then sqlType = "NUMBER(19)"
             Case "Int32"
                 sqlType = "INT"
                 If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_Oracle Then sqlType = "NUMBER(10)"
@@ -482,7 +484,7 @@ Partial Public Class SqlLib
                 End If
             Case "Byte"
                 sqlType = "TINYINT"
-                If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_Oracle Then sqlType = "NUMBER(1)"
+                If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_Oracle Then sqlType = "NUMBER(3)"
             Case "Guid"
                 sqlType = "UNIQUEIDENTIFIER"
                 If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_Oracle Then
@@ -509,13 +511,13 @@ Partial Public Class SqlLib
 
         sqlType = ConvertDataTableTypeToSQL(stDTType, MaxLength)
         ' For example, "NVARCHAR (200)" gives "NVARCHAR" and 200, "NUMBER(10)" gives "NUMBER" and
-        ' 10, and "BIGINT" gives "BIGINT" and -1.
+        ' 10, and "BIGINT" or "NVARCHAR (max)" gives -1.
         iOpen = sqlType.IndexOf("(")
         If iOpen > 0 Then
             result.DataType = Trim(Left(sqlType, iOpen))
             Dim iClose As Integer = sqlType.IndexOf(")")
             If iClose > 0 And iClose > iOpen Then
-                result.DataLength = CInt(sqlType.Substring(iOpen + 1, iClose - iOpen - 1))
+                If Not Integer.TryParse(sqlType.Substring(iOpen + 1, iClose - iOpen - 1), result.DataLength) Then result.DataLength = -1
             Else
                 result.DataLength = -1
             End If

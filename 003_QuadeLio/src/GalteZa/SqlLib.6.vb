@@ -95,7 +95,7 @@ Partial Public Class SqlLib
                 sReturn += wrapString(dr(szLoop).ToString)
             Else
                 If dr(szLoop).ToString <> "" Or emptyNumberAsNull = False Then
-                    sReturn += dr(szLoop).ToString
+                    sReturn += Convert.ToString(dr(szLoop), Globalization.CultureInfo.InvariantCulture)
                 Else
                     sReturn += "null"
                 End If
@@ -167,7 +167,11 @@ Partial Public Class SqlLib
                 bulkCopy.BatchSize = 100
                 bulkCopy.NotifyAfter = NotifyAfter
 
-                bulkCopy.WriteToServer(DT)
+                Try
+                    bulkCopy.WriteToServer(DT)
+                Finally
+                    bulkCopy.Close()
+                End Try
                 bulkCopy = Nothing
 
             ElseIf Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Or Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL _
@@ -478,6 +482,7 @@ Partial Public Class SqlLib
                         bUseUNION = False
                         Continue While
                     End If
+                    Throw
                 End Try
             End If
             Exit While
@@ -517,6 +522,7 @@ Partial Public Class SqlLib
                 sql = InSql
                 Dim dt As DataTable
                 dt = Nothing
+                Dim sDatabase As String = Settings.Database
                 For i As Integer = 0 To Cache.DatabasesList(False, True).Rows.Count - 1
                     Settings.Database = CStr(Cache.DatabasesList(False, True).Rows(i)("DBName"))
                     _ConnectionString = BuildConnectionString(True, EnumSQLServerConnectionStringProvider.ProviderDotNet)
@@ -529,6 +535,8 @@ Partial Public Class SqlLib
                         End If
                     End If
                 Next
+                Settings.Database = sDatabase
+                _ConnectionString = BuildConnectionString(True, EnumSQLServerConnectionStringProvider.ProviderDotNet)
 
             End If
 
@@ -558,6 +566,7 @@ Partial Public Class SqlLib
         Else
             IsDatabaseObjectsChangeSinceLastRead = True
             Cache.DatabaseObjectsChecksumSet(WhichDatabase)
+            _DatabaseObjectsChecksumLast = Current
         End If
     End Function
 

@@ -451,8 +451,8 @@ Partial Public Class SqlLib
             dt = Me.OpenDataTable("exec master..xp_fixeddrives", "", -1, False)
             If specificDrive IsNot Nothing Then
                 Dim aFoundRows As DataRow() = dt.Select("drive='" & specificDrive & "'")
-                dt.Rows.Clear()
-                dt.Rows.Add(aFoundRows(0))
+                dt = dt.Clone()
+                dt.ImportRow(aFoundRows(0))
 
             End If
         Catch ex As Exception
@@ -469,7 +469,7 @@ Partial Public Class SqlLib
     Protected Overridable Sub Dispose(disposing As Boolean)
         If disposing Then
             ' code to dispose the managed resources of the class
-            Config = Nothing
+            ' (Config is shared by all instances, so it stays)
             ThreadCollection = Nothing
         End If
         ' code to dispose the un-managed resources of the class
@@ -528,7 +528,7 @@ Partial Public Class SqlLib
                 aFoundRows = _DatabaseObjectChecksumList.DT.Select("Database='" & WhichDatabase & "'")
             End If
             If aFoundRows.Length > 0 Then
-                lRetVal = aFoundRows(0).Item(1)
+                lRetVal = aFoundRows(aFoundRows.Length - 1).Item(1)
             End If
             Return lRetVal
         End Function
