@@ -135,4 +135,80 @@ Public Class DLLoggerTests
         Assert.Contains(logger.MemoryLog, Function(l) l.EndsWith("[3] disk almost full"))
     End Sub
 
+    <Fact>
+    Public Sub WriteToLog_FirstWriteWhenTheOversizedLogCannotBeMoved_StillWrites()
+        ' Recycling strips ".log" from the whole path, so the move target's folder is missing.
+        Dim sDir = IO.Path.Combine(IO.Path.GetTempPath(), TestDb.UniqueName("old.logs"))
+        IO.Directory.CreateDirectory(sDir)
+        Dim sFile = IO.Path.Combine(sDir, "app.log")
+        IO.File.WriteAllText(sFile, New String("x"c, 4096))
+        Dim logger As New DLLogger
+        logger.LogType = DLLogger.LogType_Enum.LogToFile
+        logger.logFilename = sFile
+        logger.logfileMaxSizeK = 1
+
+        logger.WriteToLog("started")
+
+        Assert.Contains("started", IO.File.ReadAllText(sFile))
+    End Sub
+
+End Class
+
+''' <summary>
+''' The SqlLib pieces that only QuadeLio.dll compiles.
+''' </summary>
+Public Class QuadeLioSqlLibTests
+
+    Private Function NewLib(serverType As SQLLibConnectionSettings.Server_Type_Enum, Optional sDatabase As String = Nothing) As QuadeLio.GalteZa.SqlLib
+        Dim db As New QuadeLio.GalteZa.SqlLib(New QuadeLio.GalteZa.DLLogger)
+        db.Settings.SetAll(CInt(serverType), TestDb.Host, CInt(SQLLibConnectionSettings.Authentication_Type_Enum.SQL_Authentication), TestDb.User, TestDb.Password, If(sDatabase, TestDb.Database))
+        db.Settings.Server_Port = TestDb.DefaultPort(serverType)
+        Return db
+    End Function
+
+    <Fact>
+    Public Sub Dispose_LeavesOtherInstancesWorking()
+        Dim db = NewLib(SQLLibConnectionSettings.Server_Type_Enum.MySQL)
+        NewLib(SQLLibConnectionSettings.Server_Type_Enum.MySQL).Dispose()
+        Assert.Equal(1, CInt(db.ExecuteCommand_GetSingleResult("SELECT 1")))
+    End Sub
+
+    <Fact>
+    Public Sub ConvertDataTableTypeToSQLTypeAndSize_StringOfAnyLength_GivesMax()
+        Dim t = NewLib(SQLLibConnectionSettings.Server_Type_Enum.MySQL).ConvertDataTableTypeToSQLTypeAndSize("System.String", -1)
+        Assert.Equal("NVARCHAR", t.DataType)
+        Assert.Equal(-1, t.DataLength)
+    End Sub
+
+    <Theory, InlineData("System.Int64", "NUMBER(19)"), InlineData("System.Byte", "NUMBER(3)")>
+    Public Sub ConvertDataTableTypeToSQL_ForOracle_HoldsTheWholeRange(sType As String, sExpected As String)
+        Dim db = NewLib(SQLLibConnectionSettings.Server_Type_Enum.MySQL)
+        db.Settings.Server_Type = QuadeLio.GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_Oracle
+        Assert.Equal(sExpected, db.ConvertDataTableTypeToSQL(sType, 0))
+    End Sub
+
+    <Fact>
+    Public Sub GetDataRowValues_WithACommaCulture_WritesAPoint()
+        Dim dt As New DataTable("t")
+        dt.Columns.Add("n", GetType(Decimal))
+        dt.Rows.Add(1.5D)
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Assert.Equal("1.5", NewLib(SQLLibConnectionSettings.Server_Type_Enum.MySQL).getDataRowValues(dt.Rows(0)))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Theory, MemberData(NameOf(TestDb.ServerTypes), MemberType:=GetType(TestDb))>
+    Public Sub OpenDataTableOnAllDatabases_WithoutUnion_LeavesTheDatabaseAsItWas(serverType As SQLLibConnectionSettings.Server_Type_Enum)
+        Dim db = NewLib(serverType, TestDb.EmptyDatabase)
+        Dim sCurrent = If(serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL, "SELECT DATABASE()", "SELECT current_database()")
+
+        Assert.NotNull(db.OpenDataTableOnAllDatabases("SELECT 1 AS x", False))
+
+        Assert.Equal(TestDb.EmptyDatabase, CStr(db.ExecuteCommand_GetSingleResult(sCurrent)))
+    End Sub
+
 End Class
