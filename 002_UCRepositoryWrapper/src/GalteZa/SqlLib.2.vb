@@ -337,11 +337,11 @@ Namespace GalteZa
             Dim result As Dictionary(Of String, Boolean) = New Dictionary(Of String, Boolean)
             Dim tSQL As String = ""
             Dim vExecutionResult As Boolean = False
+            Dim sDatabase As String = Me.Settings.Database
 
             For x As Int32 = 0 To Cache.DatabasesList(False, True).Rows.Count - 1
-                ' The database is switched in the shared Settings before each run and is not
-                ' restored. After the loop, or after an exception, it names the last database
-                ' tried.
+                ' The database is switched in the shared Settings before each run and restored
+                ' after the loop. After an exception it names the last database tried.
                 Me.Settings.Database = Cache.DatabasesList(False, True).Rows(x).Item("DBName")
                 tSQL = Replace(SQLText, "{db_name}", Me.Settings.Database)
                 vExecutionResult = Me.ExecuteCommand(tSQL)
@@ -349,6 +349,7 @@ Namespace GalteZa
                 ' database name twice.
                 result.Add(Me.Settings.Database, vExecutionResult)
             Next
+            Me.Settings.Database = sDatabase
 
             Return result
 

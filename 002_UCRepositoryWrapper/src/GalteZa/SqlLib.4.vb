@@ -667,11 +667,10 @@ Partial Public Class SqlLib
 
                 SpecificDrives = dt.Select("drive='" & specificDrive & "'")
 
-                ' The Select runs before Clear so the matching row objects survive. Only the first
-                ' match is kept. If nothing matches, index 0 throws after the rows are already
-                ' cleared, and an empty table is returned.
-                dt.Rows.Clear()
-                dt.Rows.Add(SpecificDrives(0))
+                ' Only the first match is kept, copied into an empty copy of the table. If nothing
+                ' matches, index 0 throws after the copy is made, and an empty table is returned.
+                dt = dt.Clone()
+                dt.ImportRow(SpecificDrives(0))
 
             End If
         Catch ex As Exception
@@ -687,7 +686,7 @@ Partial Public Class SqlLib
 
     Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
         If disposing Then
-            Config = Nothing
+            ' Config is shared by every instance, so it is kept.
             ThreadCollection = Nothing
         End If
     End Sub

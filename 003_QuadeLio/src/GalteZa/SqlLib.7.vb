@@ -469,7 +469,7 @@ Partial Public Class SqlLib
     Protected Overridable Sub Dispose(disposing As Boolean)
         If disposing Then
             ' code to dispose the managed resources of the class
-            ' (Config is shared by all instances, so it stays)
+            ' Config is shared by every instance, so it is kept.
             ThreadCollection = Nothing
         End If
         ' code to dispose the un-managed resources of the class
@@ -601,7 +601,7 @@ Partial Public Class SqlLib
         CLR_STORED_PROCEDURE = 2048
         PLAN_GUIDE = 4096
         PRIMARY_KEY_CONSTRAINT = 8192
-        RULE = 8192
+        RULE = 1
         REPLICATION_FILTER_PROCEDURE = 16384
         SYSTEM_TABLE = 32768
         SYNONYM = 65536
