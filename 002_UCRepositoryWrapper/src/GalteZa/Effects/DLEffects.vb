@@ -280,14 +280,14 @@ Namespace GalteZa.Effects
 				Dim iBpp As Integer = Image.GetPixelFormatSize(img.PixelFormat) \ 8
 				Dim iStride As Integer = Math.Abs(imgBitmapData_in.Stride)
 				For y = 0 To img.Height - 1
-				For loopCounter = y * iStride To y * iStride + (img.Width - 1) * iBpp Step iBpp
+					For loopCounter = y * iStride To y * iStride + (img.Width - 1) * iBpp Step iBpp
 
-					Dim updatedColor As Byte() = ColorSetBrightnessARGB(255, imgPixels_in(loopCounter + 2), imgPixels_in(loopCounter + 1), imgPixels_in(loopCounter), BrightnessBalancePercent, MinimumColor)
+						Dim updatedColor As Byte() = ColorSetBrightnessARGB(255, imgPixels_in(loopCounter + 2), imgPixels_in(loopCounter + 1), imgPixels_in(loopCounter), BrightnessBalancePercent, MinimumColor)
 
-					imgPixels_in(loopCounter) = updatedColor(3)
-					imgPixels_in(loopCounter + 1) = updatedColor(2)
-					imgPixels_in(loopCounter + 2) = updatedColor(1)
-				Next
+						imgPixels_in(loopCounter) = updatedColor(3)
+						imgPixels_in(loopCounter + 1) = updatedColor(2)
+						imgPixels_in(loopCounter + 2) = updatedColor(1)
+					Next
 				Next
 
 				'lock the blank bitmap
@@ -448,11 +448,11 @@ Namespace GalteZa.Effects
 				Dim iBpp As Integer = Image.GetPixelFormatSize(img1.PixelFormat) \ 8
 				Dim iStride As Integer = Math.Abs(imgBitmapData1.Stride)
 				For y = 0 To imgHeight - 1
-				For imageLoopCounter = y * iStride To y * iStride + (imgWidth - 1) * iBpp Step iBpp
-					imgPixels1(imageLoopCounter) = CalcColorDiff(imgPixels1(imageLoopCounter), imgPixels2(imageLoopCounter), Balance)
-					imgPixels1(imageLoopCounter + 1) = CalcColorDiff(imgPixels1(imageLoopCounter + 1), imgPixels2(imageLoopCounter + 1), Balance)
-					imgPixels1(imageLoopCounter + 2) = CalcColorDiff(imgPixels1(imageLoopCounter + 2), imgPixels2(imageLoopCounter + 2), Balance)
-				Next
+					For imageLoopCounter = y * iStride To y * iStride + (imgWidth - 1) * iBpp Step iBpp
+						imgPixels1(imageLoopCounter) = CalcColorDiff(imgPixels1(imageLoopCounter), imgPixels2(imageLoopCounter), Balance)
+						imgPixels1(imageLoopCounter + 1) = CalcColorDiff(imgPixels1(imageLoopCounter + 1), imgPixels2(imageLoopCounter + 1), Balance)
+						imgPixels1(imageLoopCounter + 2) = CalcColorDiff(imgPixels1(imageLoopCounter + 2), imgPixels2(imageLoopCounter + 2), Balance)
+					Next
 				Next
 
 				'lock the blank bitmap
