@@ -298,27 +298,35 @@ Public Class SQLLibMultiplier
                 Return Stats
             End If
 
-            ' Table already exists
-            If CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.DropReCreate And DestinationObjectExists = True Then
-                WriteDebug("Dropping table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Warning)
-                ddl = "DROP TABLE " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex)
-                _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(ddl, False)
-                DestinationObjectExists = False
-            End If
+            ' A failed DROP, TRUNCATE or CREATE is thrown on to the caller once the reader and
+            ' the source connection are closed.
+            Try
+                ' Table already exists
+                If CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.DropReCreate And DestinationObjectExists = True Then
+                    WriteDebug("Dropping table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Warning)
+                    ddl = "DROP TABLE " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex)
+                    _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(ddl, False)
+                    DestinationObjectExists = False
+                End If
 
-            If CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.Truncate And DestinationObjectExists = True Then
-                WriteDebug("Truncating table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Warning)
-                ddl = "TRUNCATE TABLE " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex)
-                _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(ddl, False)
-            End If
+                If CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.Truncate And DestinationObjectExists = True Then
+                    WriteDebug("Truncating table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Warning)
+                    ddl = "TRUNCATE TABLE " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex)
+                    _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(ddl, False)
+                End If
 
-            ' Create Table
-            Dim strCreateTable As String
-            If DestinationObjectExists = False Then
-                strCreateTable = _SQLLibCollection.Item(CopyObjectParameters.SourceServerCollectionIndex).ShowCreateTableFromDataReader(mydr, CopyObjectParameters.DestinationObjectName)
-                WriteDebug("Creating table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Information)
-                _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(strCreateTable, False)
-            End If
+                ' Create Table
+                Dim strCreateTable As String
+                If DestinationObjectExists = False Then
+                    strCreateTable = _SQLLibCollection.Item(CopyObjectParameters.SourceServerCollectionIndex).ShowCreateTableFromDataReader(mydr, CopyObjectParameters.DestinationObjectName)
+                    WriteDebug("Creating table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Information)
+                    _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(strCreateTable, False)
+                End If
+            Catch
+                mydr.Close()
+                mySqlCon.Close()
+                Throw
+            End Try
 
             bcp.DestinationTableName = destinationTableName
             ' _TableName and _BulkCopyTotalRows are instance fields read by OnSqlRowsCopied.
@@ -410,31 +418,39 @@ Public Class SQLLibMultiplier
                 Return Stats
             End If
 
-            ' Table already exists
-            If CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.DropReCreate And DestinationObjectExists = True Then
-                WriteDebug("Dropping table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Warning)
-                ddl = "DROP TABLE " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex)
-                _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(ddl, False)
-                DestinationObjectExists = False
-            End If
+            ' A failed DROP, TRUNCATE or CREATE is thrown on to the caller once the reader and
+            ' the source connection are closed.
+            Try
+                ' Table already exists
+                If CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.DropReCreate And DestinationObjectExists = True Then
+                    WriteDebug("Dropping table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Warning)
+                    ddl = "DROP TABLE " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex)
+                    _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(ddl, False)
+                    DestinationObjectExists = False
+                End If
 
-            ' Truncate keeps the existing schema. The flag stays True, so no CREATE runs. Any
-            ' other policy on an existing table leaves its rows in place and appends to them.
-            If CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.Truncate And DestinationObjectExists = True Then
-                WriteDebug("Truncating table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Warning)
-                ddl = "TRUNCATE TABLE " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex)
-                _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(ddl, False)
-            End If
+                ' Truncate keeps the existing schema. The flag stays True, so no CREATE runs. Any
+                ' other policy on an existing table leaves its rows in place and appends to them.
+                If CopyObjectParameters.CopyOverwritePolicy = EnumCopyOverwritePolicy.Truncate And DestinationObjectExists = True Then
+                    WriteDebug("Truncating table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Warning)
+                    ddl = "TRUNCATE TABLE " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex)
+                    _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(ddl, False)
+                End If
 
-            ' Create Table
-            Dim strCreateTable As String
-            ' A new table's columns come from the source reader, not from the source table's own
-            ' definition.
-            If DestinationObjectExists = False Then
-                strCreateTable = _SQLLibCollection.Item(CopyObjectParameters.SourceServerCollectionIndex).ShowCreateTableFromDataReader(mydr, CopyObjectParameters.DestinationObjectName)
-                WriteDebug("Creating table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Information)
-                _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(strCreateTable, False)
-            End If
+                ' Create Table
+                Dim strCreateTable As String
+                ' A new table's columns come from the source reader, not from the source table's own
+                ' definition.
+                If DestinationObjectExists = False Then
+                    strCreateTable = _SQLLibCollection.Item(CopyObjectParameters.SourceServerCollectionIndex).ShowCreateTableFromDataReader(mydr, CopyObjectParameters.DestinationObjectName)
+                    WriteDebug("Creating table " & _wrapTableName(CopyObjectParameters.DestinationObjectName, CopyObjectParameters.DestinationServerCollectionIndex), DLLogger.LogSeverity_Enum.LogSeverity_Information)
+                    _SQLLibCollection.Item(CopyObjectParameters.DestinationServerCollectionIndex).ExecuteCommand(strCreateTable, False)
+                End If
+            Catch
+                mydr.Close()
+                mySqlCon.Close()
+                Throw
+            End Try
 
             bcp.DestinationTableName = destinationTableName
             _TableName = CopyObjectParameters.DestinationObjectName

@@ -292,8 +292,8 @@ Namespace GalteZa
                         result = False
                         If Not ignoreErrors Then
                             ' The outer Catch only handles DataException, so a rethrown
-                            ' SqlException reaches the caller; Finally still clears the
-                            ' references.
+                            ' SqlException reaches the caller once the connection is closed.
+                            myConnection.Close()
                             Throw
                         Else
                             ReportError(ex, "", DLLogger.LogSeverity_Enum.LogSeverity_Warning)

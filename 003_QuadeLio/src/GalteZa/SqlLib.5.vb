@@ -170,7 +170,8 @@ Partial Public Class SqlLib
                     If (Not ignoreErrors) Then
                         ' The outer handler below only catches DataException. A SqlException
                         ' rethrown here therefore reaches the caller instead of making the
-                        ' function return False.
+                        ' function return False. The connection is closed first.
+                        _mySQLConnection.Close()
                         Throw
                     Else
                         ReportError(ex, "", DLLogger.LogSeverity_Enum.LogSeverity_Warning)
