@@ -150,7 +150,7 @@ Partial Public Class frmMain
         ' set is skipped.
         If bIsRefreshing_LogData Then Return True
         bIsRefreshing_LogData = True
-        _m_HG()
+        _ShowHourglass()
         Try
             Dim sSQL As String = ""
             If SqlConn.Settings.Server_Type = 1 Then
@@ -186,7 +186,7 @@ Partial Public Class frmMain
             ReportError(ex, "DisplayNewLogData", GalteZa.DLLogger.LogSeverity_Enum.Error, False, Nothing)
             Return False
         Finally
-            _m_Def()
+            _HideHourglass()
             bIsRefreshing_LogData = False
         End Try
     End Function
@@ -315,7 +315,7 @@ Partial Public Class frmMain
     End Function
 
     Private Sub btnSearch_Click(sender As Object, e As EventArgs) Handles btnSearch.Click
-        _m_HG()
+        _ShowHourglass()
         Try
             Dim dt As DataTable = SqlConn.OpenDataTable(_BuildSearchSQLFromUI(), "", My.Settings.SearchTimeout, False, Nothing, False)
             If dt Is Nothing Then
@@ -336,7 +336,7 @@ Partial Public Class frmMain
         Catch ex As Exception
             ReportError(ex, "btnSearch", GalteZa.DLLogger.LogSeverity_Enum.Error, False, Nothing)
         End Try
-        _m_Def()
+        _HideHourglass()
     End Sub
 
     Private Sub btnSearch_ShowSQL_Click(sender As Object, e As EventArgs) Handles btnSearch_ShowSQL.Click

@@ -43,14 +43,14 @@ Partial Public Class frmMain
     ''' strip is repainted at once because the message loop does not run during the query that
     ''' follows.
     ''' </summary>
-    Private Sub _m_HG()
+    Private Sub _ShowHourglass()
         If lblHG.Visible = False Then
             lblHG.Visible = True
             Me.StatusStrip1.Refresh()
             Cursor = Cursors.WaitCursor
         End If
     End Sub
-    Private Sub _m_Def()
+    Private Sub _HideHourglass()
         If lblHG.Visible = True Then
             lblHG.Visible = False
             Cursor = Cursors.Default
@@ -83,7 +83,7 @@ Partial Public Class frmMain
 
     Private Function GetSourceLogDetails(ByVal SourceName As String, Optional ByVal DaysBack As Integer = -1, Optional ByVal TopRows As Integer = -1) As DataTable
         Dim oResult As DataTable = Nothing
-        _m_HG()
+        _ShowHourglass()
         Try
             ' -1 means "use the saved default", so callers that pass no value get
             ' My.Settings.DaysBackDefault.
@@ -113,7 +113,7 @@ Partial Public Class frmMain
         End Try
         ' Runs after the Catch, so the wait cursor is cleared even when the query fails. The
         ' result is then Nothing.
-        _m_Def()
+        _HideHourglass()
         Return oResult
     End Function
 
@@ -237,7 +237,7 @@ Partial Public Class frmMain
         HighlightedToolStripMenuItem.BackColor = Color.FromArgb(CInt(My.Settings.Highlight_Color))
     End Sub
     Private Sub FillTree(Optional ByVal FillSelectedSource As String = "", Optional ByVal bGetALLHistory As Boolean = False, Optional ByVal FocusOnSelectedSources As Boolean = True, Optional ByVal AddSeverityLevel As Boolean = True)
-        _m_HG()
+        _ShowHourglass()
 
         Dim tnSeverity As TreeNode = Nothing
         Dim tnOK As TreeNode = Nothing
@@ -372,7 +372,7 @@ Partial Public Class frmMain
                 ReportError(ex, "", DLLogger.LogSeverity_Enum.[Error], False, Nothing)
 
             Finally
-                _m_Def()
+                _HideHourglass()
                 Me.TreeView1.EndUpdate()
                 bIsRefreshing_LogData = False
             End Try

@@ -92,11 +92,11 @@ Module mdlMain
         System.Windows.Forms.MessageBox.Show(stMessage)
     End Sub
 
-    Private Sub _m_HG()
+    Private Sub _ShowHourglass()
         Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
     End Sub
 
-    Private Sub _m_Def()
+    Private Sub _HideHourglass()
         Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 
@@ -598,7 +598,7 @@ Module mdlMain
         If forceRefresh = False AndAlso cacheObjects IsNot Nothing AndAlso (cacheObjects.Rows.Count > 0) Then
             _DT = cacheObjects
         Else
-            _m_HG()
+            _ShowHourglass()
 
             Try
                 ' -1 means use the DaysBackDefault setting.
@@ -624,7 +624,7 @@ Module mdlMain
                 If _DT IsNot Nothing Then cacheObjects = _DT
 
                 If DaysBack = -1 Then DaysBack = My.Settings.DaysBackDefault
-                _m_Def()
+                _HideHourglass()
                 Return _DT
 
             Catch ex As Exception
@@ -633,7 +633,7 @@ Module mdlMain
                 MyLogger.WriteToLog(ex.Message, GalteZa.DLLogger.LogSeverity_Enum.Critical)
             End Try
 
-            _m_Def()
+            _HideHourglass()
         End If
 
         Return _DT
