@@ -43,8 +43,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub txtExplorerTreeSearch_KeyDown(sender As Object, e As KeyEventArgs) Handles txtExplorerTreeSearch.KeyDown
-        ' Key code 13 is Enter.
-        If e.KeyCode = 13 Then
+        If e.KeyCode = Keys.Enter Then
             ' An empty search is skipped because every node text contains the empty string, so all
             ' of them would be highlighted.
             If txtExplorerTreeSearch.Text <> "" Then
@@ -409,7 +408,7 @@ Partial Public Class frmMain
             Dim sSkipLines() As String = Nothing
             Dim sBatchDelimiter As String = vbNewLine & "GO" & vbNewLine
 
-            If DlsqlAuthDialog1.SqllibConnection.SQLServerEdition = 20 Then
+            If DlsqlAuthDialog1.SqllibConnection.SQLServerEdition = GalteZa.SqlLib.SQLServerEdition_Enum.Edition_Azure Then
                 MyLogger.WriteToLog("Azure Detected, Deploying relevant script", GalteZa.DLLogger.LogSeverity_Enum.Info, "DeployDatabaseLogExtension")
                 sFileName = "DeployAll_Azure.sql"
             End If

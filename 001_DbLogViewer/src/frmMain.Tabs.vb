@@ -153,11 +153,11 @@ Partial Public Class frmMain
         _ShowHourglass()
         Try
             Dim sSQL As String = ""
-            If SqlConn.Settings.Server_Type = 1 Then
+            If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                 sSQL = My.Settings.SQL_GetLogData
-            ElseIf SqlConn.Settings.Server_Type = 2 Then
+            ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
                 sSQL = My.Settings.SQL_GetLogData_MySQL
-            ElseIf SqlConn.Settings.Server_Type = 3 Then
+            ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
                 sSQL = My.Settings.SQL_GetLogData_PostgreSQL
             End If
             sSQL = Replace(sSQL, "%1", LogLastID.ToString)

@@ -63,11 +63,11 @@ Partial Public Class frmMain
 #Region "Core control methods"
     Private Function GetMaxLogID() As Integer
         Dim sSQLQuery As String = ""
-        If SqlConn.Settings.Server_Type = 1 Then
+        If SqlConn.Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
             sSQLQuery = My.Settings.SQL_MaxLogID
-        ElseIf SqlConn.Settings.Server_Type = 2 Then
+        ElseIf SqlConn.Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
             sSQLQuery = My.Settings.SQL_MaxLogID_MySQL
-        ElseIf SqlConn.Settings.Server_Type = 3 Then
+        ElseIf SqlConn.Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
             sSQLQuery = My.Settings.SQL_MaxLogID_PostgreSQL
         End If
         Dim oResult As Integer = 0
@@ -91,13 +91,13 @@ Partial Public Class frmMain
             If TopRows = -1 Then TopRows = My.Settings.SQLTopDefault
 
             Dim sSQLQuery As String = ""
-            If SqlConn.Settings.Server_Type = 1 Then
+            If SqlConn.Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                 ' Placeholders: %1 is days back, %2 is the source name, %3 is the row limit. The
                 ' query text is picked by Server_Type 1, 2 or 3. Any other type leaves it empty.
                 sSQLQuery = Replace(My.Settings.SQL_GetSourceDetails, "%1", DaysBack.ToString)
-            ElseIf SqlConn.Settings.Server_Type = 2 Then
+            ElseIf SqlConn.Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
                 sSQLQuery = Replace(My.Settings.SQL_GetSourceDetails_MySQL, "%1", DaysBack.ToString)
-            ElseIf SqlConn.Settings.Server_Type = 3 Then
+            ElseIf SqlConn.Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
                 sSQLQuery = Replace(My.Settings.SQL_GetSourceDetails_ALL_PostgreSQL, "%1", DaysBack.ToString)
             End If
             ' The name goes straight into the SQL text, so single quotes are doubled (a'b becomes
