@@ -150,7 +150,7 @@ Partial Public Class frmMain
 #Region "Server Info Tab Control"
 
     Private Sub _updateServerStats()
-        Dim sSQL As String = My.Settings.SQL_GetLogData_Stats.ToString
+        Dim sSQL As String = My.Settings.SQL_GetLogData_Stats
         ' MSSQL and MySQL both use the default stats query; only PostgreSQL has its own.
         If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL Then
             sSQL = My.Settings.SQL_GetLogData_Stats_PostgreSQL

@@ -74,11 +74,11 @@ Module mdlMain
 
             If sName <> "" Then s = s + sName + "."
 
-            s = s + ex.Message.ToString
+            s = s + ex.Message
 
             If extraInfo IsNot Nothing Then s = s + vbCrLf + extraInfo
 
-            MyLogger.WriteToLog(s.ToString, overrideDefaultSeverity, ex.Source)
+            MyLogger.WriteToLog(s, overrideDefaultSeverity, ex.Source)
 
             If includeMsgBox Then
                 MsgBox(s, MsgBoxStyle.Critical)
@@ -326,7 +326,7 @@ Module mdlMain
         Dim sSearch As String = ""
 
         If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MsSQL Then
-            sSearch = My.Settings.SQL_Search.ToString
+            sSearch = My.Settings.SQL_Search
 
             sColMessage = "[message]"
             sColSeverity = "[severity]"
@@ -335,14 +335,14 @@ Module mdlMain
 
         ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MySQL Then
 
-            sSearch = My.Settings.SQL_Search_MySQL.ToString
+            sSearch = My.Settings.SQL_Search_MySQL
 
             sColMessage = "message"
             sColSeverity = "severity"
             sColSource = "source"
             sColDate = "log_date"
         ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL Then
-            sSearch = My.Settings.SQL_Search_PostgreSQL.ToString
+            sSearch = My.Settings.SQL_Search_PostgreSQL
 
             sColMessage = "message"
             sColSeverity = "severity"
@@ -355,20 +355,20 @@ Module mdlMain
         sSearch = Replace(sSearch, "#!#3", My.Settings.Search_MaximumLines + 1) 'actually set limit to +1 from maxlines to show "Showing x of x.."
 
         If Not IncludeArchiveResults Then
-            sSearch = Replace(sSearch, "#!#2", My.Settings.LogTable.ToString)
+            sSearch = Replace(sSearch, "#!#2", My.Settings.LogTable)
         Else
             ' The archive union is aliased back to the log table name so that column references
             ' elsewhere in the template still resolve.
-            sSearch = Replace(sSearch, "#!#2", "(SELECT * FROM " + My.Settings.LogTable.ToString + " (nolock)" +
-                                    " UNION ALL SELECT * from " + My.Settings.LogArchiveTable.ToString + ") " +
-                                    My.Settings.LogTable.ToString + " ")
+            sSearch = Replace(sSearch, "#!#2", "(SELECT * FROM " + My.Settings.LogTable + " (nolock)" +
+                                    " UNION ALL SELECT * from " + My.Settings.LogArchiveTable + ") " +
+                                    My.Settings.LogTable + " ")
 
             If SqlConn.Settings.Server_Type <> GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MsSQL Then
                 'if not an MS server, remove the NOLOCK
                 sSearch = Replace(sSearch, "(nolock)", "")
                 ' This lowercases every occurrence of the log table name in the whole statement,
                 ' not only the one inside the union.
-                sSearch = sSearch.Replace(My.Settings.LogTable.ToString, My.Settings.LogTable.ToString.ToLower)
+                sSearch = sSearch.Replace(My.Settings.LogTable, My.Settings.LogTable.ToLower)
 
             End If
         End If
@@ -399,7 +399,7 @@ Module mdlMain
         If bFilterSource And FilterSource <> "" And FilterSource <> "<All>" Then
             iFilterCount += 1
             sSearch = Replace(sSearch, "//source", sTypeOfJoin)
-            sSearch = Replace(sSearch, sColSource + " = ''", sColSource + " = '" + EscapeSqlLiteral(FilterSource.ToString) + "'")
+            sSearch = Replace(sSearch, sColSource + " = ''", sColSource + " = '" + EscapeSqlLiteral(FilterSource) + "'")
 
             sSearch = Replace(sSearch, "\\source", "")
             sTypeOfJoin = "AND "
@@ -410,7 +410,7 @@ Module mdlMain
         If bFilterSeverity And SeverityList <> "" Then
             iFilterCount += 1
             sSearch = Replace(sSearch, "//severity", sTypeOfJoin)
-            sSearch = Replace(sSearch, sColSeverity + " IN ()", sColSeverity + " IN (" + SeverityList.ToString + ")")
+            sSearch = Replace(sSearch, sColSeverity + " IN ()", sColSeverity + " IN (" + SeverityList + ")")
 
             sSearch = Replace(sSearch, "\\severity", "")
             sTypeOfJoin = "AND "
@@ -424,8 +424,8 @@ Module mdlMain
             iFilterCount += 1
             sSearch = Replace(sSearch, "//log_date", sTypeOfJoin)
             sSearch = Replace(sSearch, sColDate + " BETWEEN ()", sColDate + " BETWEEN '" +
-                              Format(dtFilterDateFrom, "yyyy-MM-dd HH:mm:ss").ToString + "' AND '" +
-                              Format(dtFilterDateTo, "yyyy-MM-dd HH:mm:ss").ToString + "'")
+                              Format(dtFilterDateFrom, "yyyy-MM-dd HH:mm:ss") + "' AND '" +
+                              Format(dtFilterDateTo, "yyyy-MM-dd HH:mm:ss") + "'")
             sSearch = Replace(sSearch, "\\log_date", "")
             sTypeOfJoin = "AND "
         Else
