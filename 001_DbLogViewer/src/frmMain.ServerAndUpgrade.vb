@@ -60,10 +60,8 @@ Partial Public Class frmMain
 
     Private Sub mnuSearchThisSource_RT_Click(sender As Object, e As EventArgs) Handles mnuSearchThisSource_RT.Click
         If ListView1.SelectedItems.Count > 0 Then
-            Dim sSource As String
             ' Column 2 holds the source, and tab index 2 is the message search tab.
-            sSource = ListView1.SelectedItems(0).SubItems(2).Text
-            cboSources.Text = sSource
+            cboSources.Text = ListView1.SelectedItems(0).SubItems(2).Text
             TabControl1.SelectTab(2)
             txtSearch_Message.Select()
         End If
@@ -301,10 +299,8 @@ Partial Public Class frmMain
     Private Sub mnuSuppressMessagesFromSelectedSourceToolStripMenuItem_RT_Click(sender As Object, e As EventArgs) Handles mnuSuppressMessagesFromSelectedSourceToolStripMenuItem_RT.Click
         Try
             If ListView1.SelectedItems.Count > 0 Then
-                Dim sSource As String
                 ' Only the first selected row's source is suppressed.
-                sSource = ListView1.SelectedItems(0).SubItems(2).Text
-                SuppressedSources.Add(sSource)
+                SuppressedSources.Add(ListView1.SelectedItems(0).SubItems(2).Text)
             End If
         Catch ex As Exception
             ReportError(ex, "", GalteZa.DLLogger.LogSeverity_Enum.Error, False, Nothing)
