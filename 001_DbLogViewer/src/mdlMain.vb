@@ -213,11 +213,11 @@ Module mdlMain
             ReportError(ex)
         End Try
 
-        Dim A As New StructConnectionStatusAndTableExists
-        A.TableExists = bRes_Table
-        A.ConnectionStatus = connStatus
+        Dim oResult As New StructConnectionStatusAndTableExists
+        oResult.TableExists = bRes_Table
+        oResult.ConnectionStatus = connStatus
 
-        Return A
+        Return oResult
     End Function
 
     Public Sub ListViewNavigateToColor(ByVal LV As ListView, ByVal TheColor As Color,
