@@ -359,7 +359,7 @@ Partial Public Class frmMain
             pStruct = ValidateConnectionAndLogTable(SqlConn1)
 
             If PopupMessageBox Then
-                If pStruct.TableExists = True And pStruct.ConnectionStatus = GalteZa.SqlLib.Connection_Status_Enum.Connected Then
+                If pStruct.TableExists = True And pStruct.ConnectionStatus = GalteZa.SqlLib.Connection_Status_Enum.Connection_Status_Online Then
                     ' A test message is written only when a popup was requested and both the table
                     ' and the connection checks passed.
                     If WriteTestMessage Then
@@ -404,7 +404,7 @@ Partial Public Class frmMain
     Sub DeployDatabaseLogExtension()
         Dim rStatus As GalteZa.SqlLib.Connection_Status_Enum
         rStatus = DlsqlAuthDialog1.ConnectionValidate()
-        If rStatus = GalteZa.SqlLib.Connection_Status_Enum.Connected Then
+        If rStatus = GalteZa.SqlLib.Connection_Status_Enum.Connection_Status_Online Then
             Dim sFileName As String = "DeployAll.sql"
             Dim sSkipLines() As String = Nothing
             Dim sBatchDelimiter As String = vbNewLine & "GO" & vbNewLine

@@ -202,7 +202,7 @@ Module mdlMain
         Try
             With sql_control
                 connStatus = .ValidateConnectionStatus()
-                If connStatus = GalteZa.SqlLib.Connection_Status_Enum.CanConnectAndAuthenticate Then
+                If connStatus = GalteZa.SqlLib.Connection_Status_Enum.Connection_Status_Online Then
                     ' The table check runs only after the connection authenticates. On any error
                     ' the defaults TestFailure and False are returned, and nothing is thrown.
                     bRes_Table = .ObjectExists("tbllog")

@@ -6,11 +6,11 @@ Public Class SqlLibTests
     <Theory, MemberData(NameOf(TestDb.ServerTypes), MemberType:=GetType(TestDb))>
     Public Sub ValidateConnectionStatus_IsOnlineWithGoodCredentialsAndNotWithAWrongPassword(serverType As SQLLibConnectionSettings.Server_Type_Enum)
         Dim good = TestDb.Connect(serverType)
-        Assert.Equal(SqlLib.Connection_Status_Enum.Connected, good.ValidateConnectionStatus())
+        Assert.Equal(SqlLib.Connection_Status_Enum.Connection_Status_Online, good.ValidateConnectionStatus())
 
         Dim bad As New SqlLib(New DLLogger)
         bad.Settings = TestDb.Settings(serverType, "wrong-password")
-        Assert.NotEqual(SqlLib.Connection_Status_Enum.Connected, bad.ValidateConnectionStatus())
+        Assert.NotEqual(SqlLib.Connection_Status_Enum.Connection_Status_Online, bad.ValidateConnectionStatus())
     End Sub
 
     <Theory, MemberData(NameOf(TestDb.ServerTypes), MemberType:=GetType(TestDb))>
@@ -115,7 +115,7 @@ Public Class SqlLibScriptTests
         Dim db As New SqlLib(New DLLogger)
         db.Settings = TestDb.Settings(SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL)
         db.Settings.Server_Port = 1
-        Assert.NotEqual(SqlLib.Connection_Status_Enum.Connected, db.ValidateConnectionStatus())
+        Assert.NotEqual(SqlLib.Connection_Status_Enum.Connection_Status_Online, db.ValidateConnectionStatus())
     End Sub
 
 End Class

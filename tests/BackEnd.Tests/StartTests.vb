@@ -27,7 +27,7 @@ Public Class StartTests
 
         SaveConnection(serverType, TestDb.EmptyDatabase)
         Dim result = mdlMain.ValidateConnectionAndLogTable(TestDb.Connect(serverType, TestDb.EmptyDatabase))
-        Assert.Equal(SqlLib.Connection_Status_Enum.Connected, result.ConnectionStatus)
+        Assert.Equal(SqlLib.Connection_Status_Enum.Connection_Status_Online, result.ConnectionStatus)
         Assert.False(result.TableExists)
         Assert.False(mdlMain.LoadSQLSettings())
     End Sub

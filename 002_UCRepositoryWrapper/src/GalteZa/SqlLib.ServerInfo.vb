@@ -95,8 +95,6 @@ Partial Public Class SqlLib
         Connection_Status_MissingMandatoryValues = 9
         Connection_Status_Cannot_Generate_SSPI = 10
         Connection_Status_Timeout = 11
-        Connected = 3
-        CanConnectAndAuthenticate = 3
         TestFailure = 12
     End Enum
     Public Enum EnumSQLServerConnectionStringProvider
