@@ -153,7 +153,7 @@ Partial Public Class frmMain
     Private Sub _updateServerStats()
         Dim sSQL As String = My.Settings.SQL_GetLogData_Stats.ToString
         ' MSSQL and MySQL both use the default stats query; only PostgreSQL has its own.
-        If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL Then
+        If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
             sSQL = My.Settings.SQL_GetLogData_Stats_PostgreSQL
         End If
 
@@ -268,7 +268,7 @@ Partial Public Class frmMain
                 _updateServerStats()
 
                 '--- Update Disk Info
-                If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MSSQL Then
+                If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                     UcServerInfo1.Enabled = True
                     UcServerInfo1.sqlControl = SqlConn
                     UcServerInfo1.logicalServerName = SqlConn.getMachineName()
@@ -364,11 +364,11 @@ Partial Public Class frmMain
                     ' and the connection checks passed.
                     If WriteTestMessage Then
                         Dim sSQL As String = ""
-                        If SqlConn1.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MSSQL Then
+                        If SqlConn1.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                             sSQL = "exec usp_write_to_log @source='DatabaseLogTableViewer', @message='Log Test Message: OK'"
-                        ElseIf SqlConn1.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL Then
+                        ElseIf SqlConn1.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
                             sSQL = "SELECT usp_write_to_log(source:='DatabaseLogTableViewer', message:='Log Test Message: OK');"
-                        ElseIf SqlConn1.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MySQL Then
+                        ElseIf SqlConn1.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
                             ' MySQL takes positional arguments, so the four trailing numbers fill
                             ' the procedure's remaining parameters in order.
                             sSQL = "CALL usp_write_to_log('DatabaseLogTableViewer', 'Log Test Message: OK', 1, 1, 1, 1);"
@@ -416,12 +416,12 @@ Partial Public Class frmMain
 
             ' The PostgreSQL and MySQL checks come after the edition check, so they override the
             ' script it picked.
-            If DlsqlAuthDialog1.SqllibConnection.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL Then
+            If DlsqlAuthDialog1.SqllibConnection.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
                 sFileName = "postgresql\DeployAll.sql"
             End If
 
 
-            If DlsqlAuthDialog1.SqllibConnection.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MySQL Then
+            If DlsqlAuthDialog1.SqllibConnection.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
                 sFileName = "mysql\DeployAll.sql"
                 ' For MySQL, the "DELIMITER GO" line is skipped and batches split on LF followed
                 ' by GO, so files with LF-only line endings still split.

@@ -325,7 +325,7 @@ Module mdlMain
         Dim iFilterCount As Integer = 0
         Dim sSearch As String = ""
 
-        If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MsSQL Then
+        If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
             sSearch = My.Settings.SQL_Search.ToString
 
             sColMessage = "[message]"
@@ -333,7 +333,7 @@ Module mdlMain
             sColSource = "[source]"
             sColDate = "[log_date]"
 
-        ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MySQL Then
+        ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
 
             sSearch = My.Settings.SQL_Search_MySQL.ToString
 
@@ -341,7 +341,7 @@ Module mdlMain
             sColSeverity = "severity"
             sColSource = "source"
             sColDate = "log_date"
-        ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL Then
+        ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
             sSearch = My.Settings.SQL_Search_PostgreSQL.ToString
 
             sColMessage = "message"
@@ -363,7 +363,7 @@ Module mdlMain
                                     " UNION ALL SELECT * from " + My.Settings.LogArchiveTable.ToString + ") " +
                                     My.Settings.LogTable.ToString + " ")
 
-            If SqlConn.Settings.Server_Type <> GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MsSQL Then
+            If SqlConn.Settings.Server_Type <> GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                 'if not an MS server, remove the NOLOCK
                 sSearch = Replace(sSearch, "(nolock)", "")
                 ' This lowercases every occurrence of the log table name in the whole statement,
@@ -446,7 +446,7 @@ Module mdlMain
         ' Single quotes are doubled, so "it's" becomes "it''s". MySQL also treats a backslash as
         ' an escape by default, so backslashes are doubled there too.
         Dim escaped As String = value.Replace("'", "''")
-        If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MySQL Then
+        If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
             escaped = escaped.Replace("\", "\\")
         End If
         Return escaped
@@ -606,13 +606,13 @@ Module mdlMain
 
                 Dim sSql As String = ""
 
-                If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MsSQL Then
+                If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
 
                     sSql = Replace(My.Settings.SQL_GetSources, "%1", DaysBack.ToString)
-                ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MySQL Then
+                ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
 
                     sSql = Replace(My.Settings.SQL_GetSources_MySQL, "%1", DaysBack.ToString)
-                ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL Then
+                ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
 
                     sSql = Replace(My.Settings.SQL_GetSources_PostgreSQL, "%1", DaysBack.ToString)
                 End If

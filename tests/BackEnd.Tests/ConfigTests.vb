@@ -33,7 +33,7 @@ Public Class ConfigTests
 
     ''' <summary>The script, delimiter and skipped lines DeployDatabaseLogExtension picks.</summary>
     Private Function Deploy(db As SqlLib) As Boolean
-        If db.Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.MySQL Then
+        If db.Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
             Return db.ExecuteCommandFromFile(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SQL_Scripts", "mysql", "DeployAll.sql"), vbLf & "GO", False, New String() {"DELIMITER GO"})
         End If
         Return db.ExecuteCommandFromFile(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SQL_Scripts", "postgresql", "DeployAll.sql"), vbNewLine & "GO" & vbNewLine, False, Nothing)
@@ -42,7 +42,7 @@ Public Class ConfigTests
     <Theory, MemberData(NameOf(TestDb.ServerTypes), MemberType:=GetType(TestDb))>
     Public Sub InstallExtension_CreatesTableAndProcedure_OnAnEmptyDatabase_AndASecondRunKeepsTheRows(serverType As SQLLibConnectionSettings.Server_Type_Enum)
         Dim db = TestDb.Connect(serverType)
-        Dim bMySQL = serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL
+        Dim bMySQL = serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL
         For Each sDrop In {"DROP TABLE IF EXISTS tbllog", "DROP TABLE IF EXISTS tbllog_archive", If(bMySQL, "DROP PROCEDURE", "DROP FUNCTION") & " IF EXISTS usp_write_to_log"}
             Assert.True(db.ExecuteCommand(sDrop))
         Next
@@ -120,10 +120,10 @@ Public Class ConfigTests
 
     <Fact>
     Public Sub LoadFromRepository_AServerFillsTheEditor_AGroupLeavesIt()
-        Dim frm = ProgramHost.NewMainForm(SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL)
+        Dim frm = ProgramHost.NewMainForm(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL)
         Dim dlg = CType(ProgramHost.GetPrivate(frm, "DlsqlAuthDialog1"), DLSQLAuthDialog)
         Dim svr As New DLGlobalInterfaces.IRepositoryServer With {
-            .serverType = SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL, .serverAddress = "pg.local", .ServerPort = 5433,
+            .serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL, .serverAddress = "pg.local", .ServerPort = 5433,
             .AuthenticationType = SQLLibConnectionSettings.Authentication_Type_Enum.SQL_Authentication,
             .username = "reader", .password = "secret", .defaultDatabase = "logs"}
 

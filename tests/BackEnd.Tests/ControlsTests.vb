@@ -21,13 +21,13 @@ Public Class ControlsTests
         Find(Of TextBox)(dlg, "txtUsername").Text = "reader"
 
         With dlg.ConnectionSettings
-            Assert.Equal(SQLLibConnectionSettings.Server_Type_Enum.MySQL, .Server_Type)
+            Assert.Equal(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL, .Server_Type)
             Assert.Equal("db.local", .Server_Address)
             Assert.Equal(3307, .Server_Port)
             Assert.Equal(SQLLibConnectionSettings.Authentication_Type_Enum.SQL_Authentication, .Authentication_Type)
             Assert.Equal("reader", .Username)
 
-            .Server_Type = SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL
+            .Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL
             .Server_Address = "pg.local"
             .Server_Port = 5433
             .Database = "logs"

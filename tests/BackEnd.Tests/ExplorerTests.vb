@@ -76,7 +76,7 @@ Public Class ExplorerTests
             ProgramHost.AddLog(serverType, "Big", "old 2", 2, minutesAgo:=11 * 24 * 60)
             Dim sQuoted = "C:\jobs\O'Neil"
             ' AddLog puts the name into a literal, where MySQL reads a backslash as an escape.
-            ProgramHost.AddLog(serverType, If(serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL, sQuoted.Replace("\", "\\"), sQuoted), "quoted", 2)
+            ProgramHost.AddLog(serverType, If(serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL, sQuoted.Replace("\", "\\"), sQuoted), "quoted", 2)
             Dim f = ProgramHost.NewMainForm(serverType)
             ProgramHost.CallPrivate(f, "RefreshListToolStripMenuItem_Click", Nothing, EventArgs.Empty)
             Dim tv = Tree(f)
@@ -103,7 +103,7 @@ Public Class ExplorerTests
 
     <Fact>
     Public Sub SelectingASourceWithNoRowsInTheWindow_OpensItEmpty()
-        Dim serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL
+        Dim serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL
         ProgramHost.FreshLogTable(serverType)
         ProgramHost.AddLog(serverType, Nothing, "no source", 3)
         Dim f = ProgramHost.NewMainForm(serverType)
@@ -118,7 +118,7 @@ Public Class ExplorerTests
 
     <Fact>
     Public Sub OnAMessage_CopyTakesItsText_AndSearchThisSourceOpensTheSearchTabOnItsSource()
-        Dim serverType = SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL
+        Dim serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL
         ProgramHost.FreshLogTable(serverType)
         ProgramHost.AddLog(serverType, "Alpha", "a1", 1)
         ProgramHost.AddLog(serverType, "Beta", "b1", 2)

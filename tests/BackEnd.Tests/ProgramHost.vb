@@ -16,7 +16,7 @@ Friend Module ProgramHost
     ''' </summary>
     Public Sub FreshLogTable(serverType As SQLLibConnectionSettings.Server_Type_Enum)
         Dim db = TestDb.Connect(serverType)
-        Dim bMySQL = serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL
+        Dim bMySQL = serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL
         Dim sScript = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SQL_Scripts", If(bMySQL, "mysql", "postgresql"), "DeployAll.sql")
         Assert.True(db.ExecuteCommandFromFile(sScript, If(bMySQL, vbLf & "GO", vbNewLine & "GO" & vbNewLine), False, If(bMySQL, {"DELIMITER GO"}, Nothing)))
         Assert.True(db.ExecuteCommand("DELETE FROM tbllog"))
@@ -26,7 +26,7 @@ Friend Module ProgramHost
     ''' <summary>Adds a row dated minutesAgo minutes before the server's now; returns its log_id.</summary>
     Public Function AddLog(serverType As SQLLibConnectionSettings.Server_Type_Enum, sSource As String, sMessage As String, iSeverity As Integer, Optional minutesAgo As Integer = 0) As Integer
         Dim db = TestDb.Connect(serverType)
-        Dim sDate = If(serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL,
+        Dim sDate = If(serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL,
                        "NOW() - INTERVAL " & minutesAgo & " MINUTE", "now() - interval '" & minutesAgo & " minutes'")
         Assert.True(db.ExecuteCommand("INSERT INTO tbllog (log_date, severity, source, message) VALUES (" & sDate & ", " & iSeverity & ", " &
                                       If(sSource Is Nothing, "NULL", "'" & sSource.Replace("'", "''") & "'") & ", '" & sMessage.Replace("'", "''") & "')"))

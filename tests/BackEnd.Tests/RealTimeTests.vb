@@ -9,7 +9,7 @@ Imports DbLogViewer
 ''' </summary>
 Public Class RealTimeTests
 
-    Private Shared ReadOnly MySQL As SQLLibConnectionSettings.Server_Type_Enum = SQLLibConnectionSettings.Server_Type_Enum.MySQL
+    Private Shared ReadOnly MySQL As SQLLibConnectionSettings.Server_Type_Enum = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL
 
     ''' <summary>A main form whose Real-time mark is the newest row already in the table.</summary>
     Private Function FormAfterLastRow(serverType As SQLLibConnectionSettings.Server_Type_Enum) As frmMain

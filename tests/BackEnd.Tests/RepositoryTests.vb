@@ -42,7 +42,7 @@ Public Class RepositoryTests
         ' The library's own splitter runs as many batches: the connection fails at once and
         ' errors are ignored, so each non-blank batch reports progress once.
         Dim db As New SqlLib(New DLLogger)
-        db.Settings = TestDb.Settings(SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL)
+        db.Settings = TestDb.Settings(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL)
         db.Settings.Server_Port = 1
         Dim iRun As Integer = 0
         AddHandler db.SQLExecutionProgress, Sub(item, outOf, percent) iRun += 1
@@ -105,7 +105,7 @@ Public Class RepositoryTests
     Public Sub serverDataRowToSqlLibSettings_FillsTheConnectionFromAServerLoadAllRow()
         Dim s = New DLRepositoryCollection().serverDataRowToSqlLibSettings(ServerRow("MySQL", "logtest"))
 
-        Assert.Equal(SQLLibConnectionSettings.Server_Type_Enum.MySQL, s.Server_Type)
+        Assert.Equal(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL, s.Server_Type)
         Assert.Equal("127.0.0.1", s.Server_Address)
         Assert.Equal(SQLLibConnectionSettings.Authentication_Type_Enum.Authentication_Type_SQL, s.Authentication_Type)
         Assert.Equal("loguser", s.Username)

@@ -80,7 +80,7 @@ Public Class SearchTests
         ProgramHost.FreshLogTable(serverType)
         Dim iMax As Integer = ProgramHost.AppSettings.Search_MaximumLines
         Dim db = TestDb.Connect(serverType)
-        Assert.True(db.ExecuteCommand(If(serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL,
+        Assert.True(db.ExecuteCommand(If(serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL,
             "INSERT INTO tbllog (log_date, severity, source, message) SELECT NOW() - INTERVAL seq MINUTE, seq MOD 4, 'Bulk', CONCAT('bulk ', seq) FROM seq_1_to_" & (iMax + 5),
             "INSERT INTO tbllog (log_date, severity, source, message) SELECT now() - g * interval '1 minute', g % 4, 'Bulk', 'bulk ' || g FROM generate_series(1, " & (iMax + 5) & ") g")))
         Dim iNewest = CInt(db.ExecuteCommand_GetSingleResult("SELECT MAX(log_id) FROM tbllog"))

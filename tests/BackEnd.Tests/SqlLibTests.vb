@@ -33,7 +33,7 @@ Public Class SqlLibTests
 
     <Fact>
     Public Sub OpenDataTableOnAllDatabases_OneAtATime_LeavesTheConnectionOnItsOwnDatabase()
-        Dim db = TestDb.Connect(SQLLibConnectionSettings.Server_Type_Enum.MySQL)
+        Dim db = TestDb.Connect(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL)
         Dim dt = db.OpenDataTableOnAllDatabases("SELECT DATABASE() AS db", False)
         Assert.Contains(TestDb.EmptyDatabase, From r As DataRow In dt.Rows Select CStr(r("db")))
         Assert.Equal(TestDb.Database, db.Settings.Database)
@@ -43,8 +43,8 @@ Public Class SqlLibTests
     <Fact>
     Public Sub Multiplier_OpenDataTable_OnItsThreads_KeepsTheCallersThrowChoice()
         Dim m As New SQLLibMultiplier(New DLLogger)
-        m.SQLLibCollection.Add(TestDb.Connect(SQLLibConnectionSettings.Server_Type_Enum.MySQL))
-        m.SQLLibCollection.Add(TestDb.Connect(SQLLibConnectionSettings.Server_Type_Enum.MySQL))
+        m.SQLLibCollection.Add(TestDb.Connect(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL))
+        m.SQLLibCollection.Add(TestDb.Connect(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL))
         Assert.Equal(2, m.OpenDataTable("SELECT 1 AS x").Rows.Count)
         Assert.ThrowsAny(Of Exception)(Function() m.OpenDataTable("SELECT * FROM no_such_table", "", -1, True))
     End Sub
@@ -85,7 +85,7 @@ Public Class SqlLibScriptTests
     Public Sub ExecuteCommandFromFile_RunsEachBatchAndSkipsTheListedLines(serverType As SQLLibConnectionSettings.Server_Type_Enum)
         Dim db = TestDb.Connect(serverType)
         Dim sTable = TestDb.UniqueName("t_script")
-        Dim bMySQL = serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL
+        Dim bMySQL = serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL
         Dim sFile = ScriptFile("DELIMITER GO", "CREATE TABLE " & sTable & " (id INT)", "GO",
                                "INSERT INTO " & sTable & " VALUES (1)", "GO",
                                "CREATE VIEW " & sTable & "_v AS SELECT id FROM " & sTable, "GO")
@@ -113,7 +113,7 @@ Public Class SqlLibScriptTests
     <Fact>
     Public Sub Server_Port_ReachesTheConnection()
         Dim db As New SqlLib(New DLLogger)
-        db.Settings = TestDb.Settings(SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL)
+        db.Settings = TestDb.Settings(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL)
         db.Settings.Server_Port = 1
         Assert.NotEqual(SqlLib.Connection_Status_Enum.Connection_Status_Online, db.ValidateConnectionStatus())
     End Sub
@@ -168,21 +168,21 @@ Public Class QuadeLioSqlLibTests
 
     <Fact>
     Public Sub Dispose_LeavesOtherInstancesWorking()
-        Dim db = NewLib(SQLLibConnectionSettings.Server_Type_Enum.MySQL)
-        NewLib(SQLLibConnectionSettings.Server_Type_Enum.MySQL).Dispose()
+        Dim db = NewLib(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL)
+        NewLib(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL).Dispose()
         Assert.Equal(1, CInt(db.ExecuteCommand_GetSingleResult("SELECT 1")))
     End Sub
 
     <Fact>
     Public Sub ConvertDataTableTypeToSQLTypeAndSize_StringOfAnyLength_GivesMax()
-        Dim t = NewLib(SQLLibConnectionSettings.Server_Type_Enum.MySQL).ConvertDataTableTypeToSQLTypeAndSize("System.String", -1)
+        Dim t = NewLib(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL).ConvertDataTableTypeToSQLTypeAndSize("System.String", -1)
         Assert.Equal("NVARCHAR", t.DataType)
         Assert.Equal(-1, t.DataLength)
     End Sub
 
     <Theory, InlineData("System.Int64", "NUMBER(19)"), InlineData("System.Byte", "NUMBER(3)")>
     Public Sub ConvertDataTableTypeToSQL_ForOracle_HoldsTheWholeRange(sType As String, sExpected As String)
-        Dim db = NewLib(SQLLibConnectionSettings.Server_Type_Enum.MySQL)
+        Dim db = NewLib(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL)
         db.Settings.Server_Type = QuadeLio.GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_Oracle
         Assert.Equal(sExpected, db.ConvertDataTableTypeToSQL(sType, 0))
     End Sub
@@ -195,7 +195,7 @@ Public Class QuadeLioSqlLibTests
         Dim culture = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Try
-            Assert.Equal("1.5", NewLib(SQLLibConnectionSettings.Server_Type_Enum.MySQL).getDataRowValues(dt.Rows(0)))
+            Assert.Equal("1.5", NewLib(SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL).getDataRowValues(dt.Rows(0)))
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
@@ -204,7 +204,7 @@ Public Class QuadeLioSqlLibTests
     <Theory, MemberData(NameOf(TestDb.ServerTypes), MemberType:=GetType(TestDb))>
     Public Sub OpenDataTableOnAllDatabases_WithoutUnion_LeavesTheDatabaseAsItWas(serverType As SQLLibConnectionSettings.Server_Type_Enum)
         Dim db = NewLib(serverType, TestDb.EmptyDatabase)
-        Dim sCurrent = If(serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL, "SELECT DATABASE()", "SELECT current_database()")
+        Dim sCurrent = If(serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL, "SELECT DATABASE()", "SELECT current_database()")
 
         Assert.NotNull(db.OpenDataTableOnAllDatabases("SELECT 1 AS x", False))
 

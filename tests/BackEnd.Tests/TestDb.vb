@@ -13,13 +13,13 @@ Public Module TestDb
 
     Public ReadOnly Property ServerTypes As IEnumerable(Of Object())
         Get
-            Return {New Object() {SQLLibConnectionSettings.Server_Type_Enum.MySQL},
-                    New Object() {SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL}}
+            Return {New Object() {SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL},
+                    New Object() {SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL}}
         End Get
     End Property
 
     Public Function DefaultPort(serverType As SQLLibConnectionSettings.Server_Type_Enum) As Integer
-        Return If(serverType = SQLLibConnectionSettings.Server_Type_Enum.MySQL, 3306, 5432)
+        Return If(serverType = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL, 3306, 5432)
     End Function
 
     ''' <summary>Settings as the program fills them from its Config tab.</summary>

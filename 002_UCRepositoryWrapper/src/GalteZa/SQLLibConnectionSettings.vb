@@ -70,9 +70,6 @@ Namespace GalteZa
       Server_Type_Oracle = 4
       Server_Type_MongoDB = 22
       Server_Type_NuoDB = 33
-      MSSQL = 1
-      MySQL = 2
-      PostgreSQL = 3
     End Enum
     Private _Server_Type As Server_Type_Enum
     ''' <summary>
