@@ -560,10 +560,10 @@ Public Class SQLLibMultiplier
         ' Cases are checked from the highest version down, so each version takes the newest
         ' provider it supports.
         Select Case serverVersion
-            Case Is >= SqlLib.SQLServerVersion_Enum.SQLServerVersion_2008orHigher
+            Case Is >= SqlLib.SQLServerVersion_Enum.Version_SQL_Server_2008
                 provider = SqlLib.EnumSQLServerConnectionStringProvider.ProviderNativeClient10
                 provider2 = "SQLNCLI10"
-            Case Is >= SqlLib.SQLServerVersion_Enum.SQLServerVersion_2005
+            Case Is >= SqlLib.SQLServerVersion_Enum.Version_SQL_Server_2005
                 provider = SqlLib.EnumSQLServerConnectionStringProvider.ProviderNativeClient9
                 provider2 = "SQLNCLI"
             Case Else

@@ -101,8 +101,6 @@ Namespace GalteZa
             Version_Oracle_10g = 310
             Version_Oracle_11g = 311
             Version_Oracle_12g = 312
-            SQLServerVersion_2005 = 9
-            SQLServerVersion_2008orHigher = 10
 
 
         End Enum
