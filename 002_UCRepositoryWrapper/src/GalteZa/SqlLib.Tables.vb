@@ -122,7 +122,7 @@ Namespace GalteZa
                     If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then groupSize = 100
                     sql = ""
                     Dim useMultiRowValues As Boolean = False
-                    If Settings IsNot Nothing AndAlso (Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer And SQLServerVersion >= 10) Then
+                    If Settings IsNot Nothing AndAlso (Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer And SQLServerVersion >= SQLServerVersion_Enum.Version_SQL_Server_2008) Then
                         useMultiRowValues = True
                     End If
                     For i = 0 To DT.Rows.Count - 1
@@ -249,7 +249,7 @@ Namespace GalteZa
                 'sys.dm_sql_referencing_entities (https://msdn.microsoft.com/en-us/library/bb677315.aspx)
                 Dim sql As String = Config.sql_GetTableProperties.ToString
                 sql = sql.Replace("{table}", tableName)
-                If Me.SQLServerVersion < 10 Then
+                If Me.SQLServerVersion < SQLServerVersion_Enum.Version_SQL_Server_2008 Then
                     'for SQL 2005
                     sql = sql.Replace("SELECT COUNT(1) AS referencing_entities FROM sys.dm_sql_referencing_entities(@TheTable,'OBJECT')", "SELECT 0 AS referencing_entities")
                     Dim RefPos As Integer = sql.IndexOf("----- Ref's")
@@ -434,10 +434,10 @@ TryAgain:
             Dim sql As String = ""
             If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                 If _SQLServerVersion = SQLServerVersion_Enum.Version_SQL_Server_NotChecked Then GetSQLServerVersion(-1)
-                If SQLServerVersion < 10 Then
+                If SQLServerVersion < SQLServerVersion_Enum.Version_SQL_Server_2008 Then
                     '2005 - sql_memoryinfo_SQLServer_2005 
                     sql = Config.sql_memoryinfo_SQLServer_2005.ToString
-                ElseIf SQLServerVersion < 11 Then
+                ElseIf SQLServerVersion < SQLServerVersion_Enum.Version_SQL_Server_2012 Then
                     '2008 /2008R2 - sql_memoryinfo_SQLServer_2008
                     sql = Config.sql_memoryinfo_SQLServer_2008.ToString
                 Else
@@ -459,7 +459,7 @@ TryAgain:
             If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                 If _SQLServerVersion = SQLServerVersion_Enum.Version_SQL_Server_NotChecked Then GetSQLServerVersion(-1)
                 If bIsQuery = False Then
-                    If SQLServerVersion > 8 Then
+                    If SQLServerVersion > SQLServerVersion_Enum.Version_SQL_Server_2000 Then
                         sql = Config.sql_rowcount_table_quick_SQLServer.ToString
                     Else
                         sql = Config.sql_rowcount_table_regular_SQLServer.ToString

@@ -421,11 +421,11 @@ Partial Public Class SqlLib
 
             sResult = Config.sql_SearchString_Template_Basic_SQLServer
 
-            If ObjectTypesBitwise = 1073741824L Then
+            If ObjectTypesBitwise = EnumDatabaseObjectInternalType.CODE_SCRIPT Then
                 sResult = Replace(sResult, "so.name like '{search_string}'", "0=1")
             End If
 
-            If (ObjectTypesBitwise And 1073741824L) > 0 Then
+            If (ObjectTypesBitwise And EnumDatabaseObjectInternalType.CODE_SCRIPT) > 0 Then
                 sResult = Replace(sResult, "1=0", "sm.definition LIKE '{search_string}'")
             End If
 
