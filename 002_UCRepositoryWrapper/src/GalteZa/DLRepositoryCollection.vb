@@ -171,8 +171,7 @@ Public Class DLRepositoryCollection
             strSQL = _Settings.Servers.ToString()
         End If
 
-        Dim dt As DataTable = _MyConnection.ExecuteCommandWithParametersReturnDataTable(CMD, "")
-        Return dt
+        Return _MyConnection.ExecuteCommandWithParametersReturnDataTable(CMD, "")
     End Function
 
     'sp procedures

@@ -258,8 +258,7 @@ Namespace GalteZa
     Public Function Clone() As Object Implements ICloneable.Clone
       ' MemberwiseClone is a shallow copy. Every field is a value type or an immutable String, so
       ' the copy can be changed without affecting this object. IsDirty is copied as it stands.
-      Dim r As SQLLibConnectionSettings = CType(Me.MemberwiseClone, SQLLibConnectionSettings)
-      Return r
+      Return Me.MemberwiseClone
     End Function
   End Class 'End of Connection_Settings classas
 

@@ -85,7 +85,7 @@ Public Class SQLLibMultiplier
     Private Sub OnSqlRowsCopied(ByVal sender As Object, ByVal args As SqlRowsCopiedEventArgs)
         ' args.RowsCopied is the running total for the whole copy, not the rows in the latest
         ' batch.
-        RaiseEvent BulkCopyProgressChanged(_TableName, CType(args.RowsCopied, Long), _BulkCopyTotalRows)
+        RaiseEvent BulkCopyProgressChanged(_TableName, args.RowsCopied, _BulkCopyTotalRows)
         MyLogger.WriteToLog(_TableName & " - " & args.RowsCopied.ToString & " Row/s Copied", DLLogger.LogSeverity_Enum.LogSeverity_Verbose, "")
     End Sub
 

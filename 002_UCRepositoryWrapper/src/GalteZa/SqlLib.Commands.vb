@@ -818,11 +818,7 @@ Namespace GalteZa
         Public Function ShowCreateTableFromDataReader(ByVal dr As SqlDataReader, ByVal TableName As String) As String
 
             ' The reader must still be open to give its schema table.
-            Dim dtX = dr.GetSchemaTable()
-
-            Dim x As String = ShowCreateTableSQLSyntaxFromDataTable(dtX, True, TableName)
-
-            Return x
+            Return ShowCreateTableSQLSyntaxFromDataTable(dr.GetSchemaTable(), True, TableName)
 
         End Function
 

@@ -128,7 +128,7 @@ Namespace GalteZa
                     For i = 0 To DT.Rows.Count - 1
                         Dim r As Long = i
                         ' Add records to DT into sql
-                        recs = "(" & getDataRowValues(DT.Rows(CInt(i))) & ")"
+                        recs = "(" & getDataRowValues(DT.Rows(i)) & ")"
                         If Not useMultiRowValues Then
                             sql = sql & "INSERT INTO " & WrapTableOrFieldName(DT.TableName) & vbCrLf & " " & cols & vbCrLf & " VALUES " & vbCrLf & recs & ";" & vbCrLf
                         Else
@@ -175,7 +175,7 @@ Namespace GalteZa
                     Dim recs As String = ""
                     sql = "INSERT ALL "
                     For i = 0 To DT.Rows.Count - 1
-                        recs = "(" & getDataRowValues(DT.Rows(CInt(i))) & ")"
+                        recs = "(" & getDataRowValues(DT.Rows(i)) & ")"
                         sql = sql & "INTO " & WrapTableOrFieldName(DT.TableName) & vbCrLf & " " & cols & vbCrLf & " VALUES " & vbCrLf & recs & vbCrLf
                         If ((i Mod groupSize = 0) Or i = DT.Rows.Count - 1) Then
                             sql &= vbCrLf & "SELECT * FROM dual"
@@ -210,8 +210,7 @@ Namespace GalteZa
         Public Function QUOTENAME(ByVal inStr As String, Optional ByVal QuoteChar As String = "'") As String
             'Search the string for any place that the quotechar appears and then escape it with a double quotes.
             'http://msdn.microsoft.com/en-us/library/ms176053.aspx
-            Dim s As String = inStr.Replace(QuoteChar, QuoteChar & QuoteChar)
-            Return s
+            Return inStr.Replace(QuoteChar, QuoteChar & QuoteChar)
         End Function
         Public Function GetTables(ByVal bGetExtendedDetails As Boolean) As DataTable
             Dim sql As String = ""
@@ -235,8 +234,7 @@ Namespace GalteZa
                         sql = Config.sql_ListTables_Simple_PostgreSQL ' DBStruct_sql_ListTables_Simple_PostgreSQL
                     End If
                 End If
-                Dim dt As DataTable = OpenDataTable(sql, "Tables", -1, True)
-                Return dt
+                Return OpenDataTable(sql, "Tables", -1, True)
             Catch ex As System.Exception
                 ReportError(ex, "GetTables", DLLogger.LogSeverity_Enum.LogSeverity_Error)
                 Throw
@@ -269,8 +267,7 @@ Namespace GalteZa
                 If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                     sql = Config.sql_ListTables_Full_TopX_SQLServer.Replace("{%1}", Top.ToString)
                 End If
-                Dim dt As DataTable = OpenDataTable(sql, "TOP " & Top.ToString & "Tables, by size", -1, True)
-                Return dt
+                Return OpenDataTable(sql, "TOP " & Top.ToString & "Tables, by size", -1, True)
             Catch ex As System.Exception
                 ReportError(ex, "GetTopSizeTables", DLLogger.LogSeverity_Enum.LogSeverity_Error)
                 Throw
@@ -283,8 +280,7 @@ Namespace GalteZa
                     sql = Config.sql_ListTables_Full_TopX_SQLServer.Replace("{%1}", Top.ToString)
                     sql = sql.Replace("total_size_in_k DESC", "table_rank_total ASC")
                 End If
-                Dim dt As DataTable = OpenDataTable(sql, "TOP " & Top.ToString & "Tables, by rank", -1, True)
-                Return dt
+                Return OpenDataTable(sql, "TOP " & Top.ToString & "Tables, by rank", -1, True)
             Catch ex As System.Exception
                 ReportError(ex, "GetTopRankUsageTables", DLLogger.LogSeverity_Enum.LogSeverity_Error)
                 Throw
@@ -444,8 +440,7 @@ TryAgain:
                     ' > 2008
                     sql = Config.sql_memoryinfo_SQLServer_2012.ToString
                 End If
-                Dim dt As DataTable = OpenDataTable(sql, "MemoryInfo", -1, False)
-                Return dt
+                Return OpenDataTable(sql, "MemoryInfo", -1, False)
             Else
                 WriteDebug("GetMemoryInfo not suppoted for " & Settings.Server_Type.ToString, DLLogger.LogSeverity_Enum.LogSeverity_Verbose, "")
             End If

@@ -391,8 +391,7 @@ Namespace GalteZa.Effects
 		End Function
 
 		Public Function CreateEmptyBitmap(ByVal width As Integer, ByVal height As Integer, ByVal col As Color) As Bitmap
-			Dim newPic = New Bitmap(width, height, 0, Imaging.PixelFormat.Format32bppArgb, IntPtr.Zero)
-			Return newPic
+			Return New Bitmap(width, height, 0, Imaging.PixelFormat.Format32bppArgb, IntPtr.Zero)
 		End Function
 
 		''' <summary>
@@ -599,8 +598,7 @@ Namespace GalteZa.Effects
 
 			End If
 
-			Dim rtnvalue = Color.FromArgb(255, clrr, clrg, clrb)
-			Return rtnvalue
+			Return Color.FromArgb(255, clrr, clrg, clrb)
 
 		End Function
 
@@ -1086,7 +1084,7 @@ Namespace GalteZa.Effects
 					img1.SetPixel(x, y, Color.FromArgb(255, newRedValue, newGreenValue, newBlueValue))
 				Next
 			Next
-			Return CType(img1, Bitmap)
+			Return img1
 		End Function
 
 		Public Function XorImageDirect(ByVal img1 As Bitmap, Optional ByVal gridStep As Int16 = 1) As Bitmap
@@ -1104,7 +1102,7 @@ Namespace GalteZa.Effects
 				Next
 			Next
 			bytearray.UnlockBitmap()
-			Return CType(img1, Bitmap)
+			Return img1
 		End Function
 
 		''' <summary>
