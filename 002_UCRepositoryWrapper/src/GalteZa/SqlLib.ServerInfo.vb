@@ -259,10 +259,7 @@ Partial Public Class SqlLib
     ''' </summary>
     Dim dtLastFileStats As DataTable
     Public Function GetTableListForFileGroup(sFileGroup As String) As DataTable
-        Dim tmpSql As String
-
-        tmpSql = Replace(Config.sql_ListTables_PerFileGroup_SQLServer, "{filegroup}", Replace(sFileGroup, "'", "''"))
-        Return OpenDataTable(tmpSql, "", -1, False)
+        Return OpenDataTable(Replace(Config.sql_ListTables_PerFileGroup_SQLServer, "{filegroup}", Replace(sFileGroup, "'", "''")), "", -1, False)
     End Function
 
 
@@ -279,49 +276,31 @@ Partial Public Class SqlLib
     End Function
 
     Public Function GetOrphanTablesList() As DataTable
-        Dim tmpSql As String
-
-        tmpSql = Config.sql_GetOrphanTablesList.ToString
-        Return OpenDataTable(tmpSql, "", -1, False)
+        Return OpenDataTable(Config.sql_GetOrphanTablesList.ToString, "", -1, False)
     End Function
 
 
     Public Function GetMasterBlockerInfo() As DataTable
-        Dim tmpSql As String
-
-        tmpSql = Config.sql_GetMasterBlockersInfo.ToString
-        Return OpenDataTable(tmpSql, "", -1, False)
+        Return OpenDataTable(Config.sql_GetMasterBlockersInfo.ToString, "", -1, False)
     End Function
 
 
     Public Function GetActiveSQLCommands() As DataTable
-        Dim tmpSql As String
-
-        tmpSql = Config.sql_GetActiveSQLCommands_SQLServer.ToString
-        Return OpenDataTable(tmpSql, "", -1, False)
+        Return OpenDataTable(Config.sql_GetActiveSQLCommands_SQLServer.ToString, "", -1, False)
     End Function
 
 
     Public Function GetActiveOpenTransactions() As DataTable
-        Dim tmpSql As String
-
-        tmpSql = Config.sql_GetActiveOpenTransactions_SQLServer
-        Return OpenDataTable(tmpSql, "", -1, False)
+        Return OpenDataTable(Config.sql_GetActiveOpenTransactions_SQLServer, "", -1, False)
     End Function
 
 
     Public Function GetJobsOutlook() As DataTable
-        Dim tmpSql As String
-
-        tmpSql = Config.sql_GetJobsOutlook_SqlServer.ToString
-        Return OpenDataTable(tmpSql, "", -1, False)
+        Return OpenDataTable(Config.sql_GetJobsOutlook_SqlServer.ToString, "", -1, False)
     End Function
 
     Public Function GetJobsCurrentlyRunning() As DataTable
-        Dim tmpSql As String
-
-        tmpSql = Config.sql_GetJobsCurrentlyRunning_SqlServer.ToString
-        Return OpenDataTable(tmpSql, "", -1, False)
+        Return OpenDataTable(Config.sql_GetJobsCurrentlyRunning_SqlServer.ToString, "", -1, False)
     End Function
 
     Public Function GeLiveExecutionStatsCount(Optional ByVal sampleSeconds As Integer = 1) As DataTable
@@ -335,17 +314,11 @@ Partial Public Class SqlLib
     End Function
 
     Public Function GetJobsLongRunning() As DataTable
-        Dim tmpSql As String
-
-        tmpSql = Config.sql_GetJobsLongRunning_SqlServer.ToString
-        Return OpenDataTable(tmpSql, "", -1, False)
+        Return OpenDataTable(Config.sql_GetJobsLongRunning_SqlServer.ToString, "", -1, False)
     End Function
 
     Public Function GetIOActivity() As DataTable
-        Dim tmpSql As String
-
-        tmpSql = Config.sql_GetIOActivity.ToString
-        Return OpenDataTable(tmpSql, "", -1, False)
+        Return OpenDataTable(Config.sql_GetIOActivity.ToString, "", -1, False)
     End Function
 
 
