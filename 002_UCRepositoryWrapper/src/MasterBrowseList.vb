@@ -275,7 +275,7 @@ Public Class MasterBrowseList
     ''' </summary>
     Public Function CheckServerPort(ByVal ServerAddr As String, _
                                     ByVal Port As Integer, Optional ByRef ReturnStream As String = "") As Boolean
-        Dim ectpIP As System.Net.IPAddress
+        Dim serverIP As System.Net.IPAddress
         CheckServerPort = False
         Dim myTCP As New TcpClient()
 
@@ -284,16 +284,16 @@ Public Class MasterBrowseList
             ' When DNS gives no addresses, ServerAddr is read as a literal IP; a lookup failure
             ' throws and ends in False.
             If ipHostInfo.AddressList.Length = 0 Then
-                ectpIP = System.Net.IPAddress.Parse(ServerAddr)
+                serverIP = System.Net.IPAddress.Parse(ServerAddr)
             Else
-                ectpIP = ipHostInfo.AddressList(ipHostInfo.AddressList.Length - 1)
+                serverIP = ipHostInfo.AddressList(ipHostInfo.AddressList.Length - 1)
             End If
 
 
             ' These are milliseconds and they do not limit Connect.
             myTCP.SendTimeout = 2
             myTCP.ReceiveTimeout = 2
-            myTCP.Connect(ectpIP, Port)
+            myTCP.Connect(serverIP, Port)
 
             Dim stream As NetworkStream = myTCP.GetStream()
 

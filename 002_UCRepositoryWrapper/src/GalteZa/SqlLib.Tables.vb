@@ -310,9 +310,9 @@ TryAgain:
                 If bRunAsync = False Then
                     For i = 0 To ObjectSearchParameters.ListOfDatabases.Count - 1
                         WriteDebug("Searching in " & ObjectSearchParameters.ListOfDatabases(i).ToString, DLLogger.LogSeverity_Enum.LogSeverity_Verbose, Src)
-                        Dim sqlxslt As String = _SearchBuildStringForDatabase(ObjectSearchParameters.ListOfDatabases(i).ToString, ObjectSearchParameters.SearchString, ObjectSearchParameters.SearchWildCardSwitch, ObjectSearchParameters.ObjectType)
+                        Dim searchSQL As String = _SearchBuildStringForDatabase(ObjectSearchParameters.ListOfDatabases(i).ToString, ObjectSearchParameters.SearchString, ObjectSearchParameters.SearchWildCardSwitch, ObjectSearchParameters.ObjectType)
                         Dim dt1 As New DataTable
-                        dt1 = OpenDataTable(sqlxslt, "", -1, False)
+                        dt1 = OpenDataTable(searchSQL, "", -1, False)
                         dt.Merge(dt1, True, MissingSchemaAction.AddWithKey)
                         If i = 0 Then
                             Dim idColumn As New DataColumn("Counter", Type.GetType("System.Int32"))
