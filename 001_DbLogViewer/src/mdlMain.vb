@@ -202,7 +202,7 @@ Module mdlMain
         Try
             With sql_control
                 connStatus = .ValidateConnectionStatus()
-                If connStatus = GalteZa.SqlLib.Connection_Status_Enum.CanConnectAndAuthenticate Then
+                If connStatus = GalteZa.SqlLib.Connection_Status_Enum.Connection_Status_Online Then
                     ' The table check runs only after the connection authenticates. On any error
                     ' the defaults TestFailure and False are returned, and nothing is thrown.
                     bRes_Table = .ObjectExists("tbllog")
@@ -325,7 +325,7 @@ Module mdlMain
         Dim iFilterCount As Integer = 0
         Dim sSearch As String = ""
 
-        If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MsSQL Then
+        If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
             sSearch = My.Settings.SQL_Search
 
             sColMessage = "[message]"
@@ -333,7 +333,7 @@ Module mdlMain
             sColSource = "[source]"
             sColDate = "[log_date]"
 
-        ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MySQL Then
+        ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
 
             sSearch = My.Settings.SQL_Search_MySQL
 
@@ -341,7 +341,7 @@ Module mdlMain
             sColSeverity = "severity"
             sColSource = "source"
             sColDate = "log_date"
-        ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL Then
+        ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
             sSearch = My.Settings.SQL_Search_PostgreSQL
 
             sColMessage = "message"
@@ -363,7 +363,7 @@ Module mdlMain
                                     " UNION ALL SELECT * from " + My.Settings.LogArchiveTable + ") " +
                                     My.Settings.LogTable + " ")
 
-            If SqlConn.Settings.Server_Type <> GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MsSQL Then
+            If SqlConn.Settings.Server_Type <> GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                 'if not an MS server, remove the NOLOCK
                 sSearch = Replace(sSearch, "(nolock)", "")
                 ' This lowercases every occurrence of the log table name in the whole statement,
@@ -446,7 +446,7 @@ Module mdlMain
         ' Single quotes are doubled, so "it's" becomes "it''s". MySQL also treats a backslash as
         ' an escape by default, so backslashes are doubled there too.
         Dim escaped As String = value.Replace("'", "''")
-        If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MySQL Then
+        If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
             escaped = escaped.Replace("\", "\\")
         End If
         Return escaped
@@ -606,13 +606,13 @@ Module mdlMain
 
                 Dim sSql As String = ""
 
-                If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MsSQL Then
+                If SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
 
                     sSql = Replace(My.Settings.SQL_GetSources, "%1", DaysBack.ToString)
-                ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.MySQL Then
+                ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_MySQL Then
 
                     sSql = Replace(My.Settings.SQL_GetSources_MySQL, "%1", DaysBack.ToString)
-                ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.PostgreSQL Then
+                ElseIf SqlConn.Settings.Server_Type = GalteZa.SQLLibConnectionSettings.Server_Type_Enum.Server_Type_PostgreSQL Then
 
                     sSql = Replace(My.Settings.SQL_GetSources_PostgreSQL, "%1", DaysBack.ToString)
                 End If

@@ -85,7 +85,7 @@ Public Class SQLLibMultiplier
     Private Sub OnSqlRowsCopied(ByVal sender As Object, ByVal args As SqlRowsCopiedEventArgs)
         ' args.RowsCopied is the running total for the whole copy, not the rows in the latest
         ' batch.
-        RaiseEvent BulkCopyProgressChanged(_TableName, CType(args.RowsCopied, Long), _BulkCopyTotalRows)
+        RaiseEvent BulkCopyProgressChanged(_TableName, args.RowsCopied, _BulkCopyTotalRows)
         MyLogger.WriteToLog(_TableName & " - " & args.RowsCopied.ToString & " Row/s Copied", DLLogger.LogSeverity_Enum.LogSeverity_Verbose, "")
     End Sub
 
@@ -560,10 +560,10 @@ Public Class SQLLibMultiplier
         ' Cases are checked from the highest version down, so each version takes the newest
         ' provider it supports.
         Select Case serverVersion
-            Case Is >= SqlLib.SQLServerVersion_Enum.SQLServerVersion_2008orHigher
+            Case Is >= SqlLib.SQLServerVersion_Enum.Version_SQL_Server_2008
                 provider = SqlLib.EnumSQLServerConnectionStringProvider.ProviderNativeClient10
                 provider2 = "SQLNCLI10"
-            Case Is >= SqlLib.SQLServerVersion_Enum.SQLServerVersion_2005
+            Case Is >= SqlLib.SQLServerVersion_Enum.Version_SQL_Server_2005
                 provider = SqlLib.EnumSQLServerConnectionStringProvider.ProviderNativeClient9
                 provider2 = "SQLNCLI"
             Case Else

@@ -122,13 +122,13 @@ Namespace GalteZa
                     If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then groupSize = 100
                     sql = ""
                     Dim useMultiRowValues As Boolean = False
-                    If Settings IsNot Nothing AndAlso (Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer And SQLServerVersion >= 10) Then
+                    If Settings IsNot Nothing AndAlso (Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer And SQLServerVersion >= SQLServerVersion_Enum.Version_SQL_Server_2008) Then
                         useMultiRowValues = True
                     End If
                     For i = 0 To DT.Rows.Count - 1
                         Dim r As Long = i
                         ' Add records to DT into sql
-                        recs = "(" & getDataRowValues(DT.Rows(CInt(i))) & ")"
+                        recs = "(" & getDataRowValues(DT.Rows(i)) & ")"
                         If Not useMultiRowValues Then
                             sql = sql & "INSERT INTO " & WrapTableOrFieldName(DT.TableName) & vbCrLf & " " & cols & vbCrLf & " VALUES " & vbCrLf & recs & ";" & vbCrLf
                         Else
@@ -175,7 +175,7 @@ Namespace GalteZa
                     Dim recs As String = ""
                     sql = "INSERT ALL "
                     For i = 0 To DT.Rows.Count - 1
-                        recs = "(" & getDataRowValues(DT.Rows(CInt(i))) & ")"
+                        recs = "(" & getDataRowValues(DT.Rows(i)) & ")"
                         sql = sql & "INTO " & WrapTableOrFieldName(DT.TableName) & vbCrLf & " " & cols & vbCrLf & " VALUES " & vbCrLf & recs & vbCrLf
                         If ((i Mod groupSize = 0) Or i = DT.Rows.Count - 1) Then
                             sql &= vbCrLf & "SELECT * FROM dual"
@@ -210,8 +210,7 @@ Namespace GalteZa
         Public Function QUOTENAME(ByVal inStr As String, Optional ByVal QuoteChar As String = "'") As String
             'Search the string for any place that the quotechar appears and then escape it with a double quotes.
             'http://msdn.microsoft.com/en-us/library/ms176053.aspx
-            Dim s As String = inStr.Replace(QuoteChar, QuoteChar & QuoteChar)
-            Return s
+            Return inStr.Replace(QuoteChar, QuoteChar & QuoteChar)
         End Function
         Public Function GetTables(ByVal bGetExtendedDetails As Boolean) As DataTable
             Dim sql As String = ""
@@ -235,8 +234,7 @@ Namespace GalteZa
                         sql = Config.sql_ListTables_Simple_PostgreSQL ' DBStruct_sql_ListTables_Simple_PostgreSQL
                     End If
                 End If
-                Dim dt As DataTable = OpenDataTable(sql, "Tables", -1, True)
-                Return dt
+                Return OpenDataTable(sql, "Tables", -1, True)
             Catch ex As System.Exception
                 ReportError(ex, "GetTables", DLLogger.LogSeverity_Enum.LogSeverity_Error)
                 Throw
@@ -249,7 +247,7 @@ Namespace GalteZa
                 'sys.dm_sql_referencing_entities (https://msdn.microsoft.com/en-us/library/bb677315.aspx)
                 Dim sql As String = Config.sql_GetTableProperties.ToString
                 sql = sql.Replace("{table}", tableName)
-                If Me.SQLServerVersion < 10 Then
+                If Me.SQLServerVersion < SQLServerVersion_Enum.Version_SQL_Server_2008 Then
                     'for SQL 2005
                     sql = sql.Replace("SELECT COUNT(1) AS referencing_entities FROM sys.dm_sql_referencing_entities(@TheTable,'OBJECT')", "SELECT 0 AS referencing_entities")
                     Dim RefPos As Integer = sql.IndexOf("----- Ref's")
@@ -269,8 +267,7 @@ Namespace GalteZa
                 If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                     sql = Config.sql_ListTables_Full_TopX_SQLServer.Replace("{%1}", Top.ToString)
                 End If
-                Dim dt As DataTable = OpenDataTable(sql, "TOP " & Top.ToString & "Tables, by size", -1, True)
-                Return dt
+                Return OpenDataTable(sql, "TOP " & Top.ToString & "Tables, by size", -1, True)
             Catch ex As System.Exception
                 ReportError(ex, "GetTopSizeTables", DLLogger.LogSeverity_Enum.LogSeverity_Error)
                 Throw
@@ -283,8 +280,7 @@ Namespace GalteZa
                     sql = Config.sql_ListTables_Full_TopX_SQLServer.Replace("{%1}", Top.ToString)
                     sql = sql.Replace("total_size_in_k DESC", "table_rank_total ASC")
                 End If
-                Dim dt As DataTable = OpenDataTable(sql, "TOP " & Top.ToString & "Tables, by rank", -1, True)
-                Return dt
+                Return OpenDataTable(sql, "TOP " & Top.ToString & "Tables, by rank", -1, True)
             Catch ex As System.Exception
                 ReportError(ex, "GetTopRankUsageTables", DLLogger.LogSeverity_Enum.LogSeverity_Error)
                 Throw
@@ -314,9 +310,9 @@ TryAgain:
                 If bRunAsync = False Then
                     For i = 0 To ObjectSearchParameters.ListOfDatabases.Count - 1
                         WriteDebug("Searching in " & ObjectSearchParameters.ListOfDatabases(i).ToString, DLLogger.LogSeverity_Enum.LogSeverity_Verbose, Src)
-                        Dim sqlxslt As String = _SearchBuildStringForDatabase(ObjectSearchParameters.ListOfDatabases(i).ToString, ObjectSearchParameters.SearchString, ObjectSearchParameters.SearchWildCardSwitch, ObjectSearchParameters.ObjectType)
+                        Dim searchSQL As String = _SearchBuildStringForDatabase(ObjectSearchParameters.ListOfDatabases(i).ToString, ObjectSearchParameters.SearchString, ObjectSearchParameters.SearchWildCardSwitch, ObjectSearchParameters.ObjectType)
                         Dim dt1 As New DataTable
-                        dt1 = OpenDataTable(sqlxslt, "", -1, False)
+                        dt1 = OpenDataTable(searchSQL, "", -1, False)
                         dt.Merge(dt1, True, MissingSchemaAction.AddWithKey)
                         If i = 0 Then
                             Dim idColumn As New DataColumn("Counter", Type.GetType("System.Int32"))
@@ -434,18 +430,17 @@ TryAgain:
             Dim sql As String = ""
             If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                 If _SQLServerVersion = SQLServerVersion_Enum.Version_SQL_Server_NotChecked Then GetSQLServerVersion(-1)
-                If SQLServerVersion < 10 Then
+                If SQLServerVersion < SQLServerVersion_Enum.Version_SQL_Server_2008 Then
                     '2005 - sql_memoryinfo_SQLServer_2005 
                     sql = Config.sql_memoryinfo_SQLServer_2005.ToString
-                ElseIf SQLServerVersion < 11 Then
+                ElseIf SQLServerVersion < SQLServerVersion_Enum.Version_SQL_Server_2012 Then
                     '2008 /2008R2 - sql_memoryinfo_SQLServer_2008
                     sql = Config.sql_memoryinfo_SQLServer_2008.ToString
                 Else
                     ' > 2008
                     sql = Config.sql_memoryinfo_SQLServer_2012.ToString
                 End If
-                Dim dt As DataTable = OpenDataTable(sql, "MemoryInfo", -1, False)
-                Return dt
+                Return OpenDataTable(sql, "MemoryInfo", -1, False)
             Else
                 WriteDebug("GetMemoryInfo not suppoted for " & Settings.Server_Type.ToString, DLLogger.LogSeverity_Enum.LogSeverity_Verbose, "")
             End If
@@ -459,7 +454,7 @@ TryAgain:
             If Settings.Server_Type = SQLLibConnectionSettings.Server_Type_Enum.Server_Type_SQLServer Then
                 If _SQLServerVersion = SQLServerVersion_Enum.Version_SQL_Server_NotChecked Then GetSQLServerVersion(-1)
                 If bIsQuery = False Then
-                    If SQLServerVersion > 8 Then
+                    If SQLServerVersion > SQLServerVersion_Enum.Version_SQL_Server_2000 Then
                         sql = Config.sql_rowcount_table_quick_SQLServer.ToString
                     Else
                         sql = Config.sql_rowcount_table_regular_SQLServer.ToString
