@@ -33,10 +33,10 @@ Partial Class ContactLinks
         Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.ContactUsThroughToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem3 = New System.Windows.Forms.ToolStripSeparator()
-        Me.btnGooglePlus = New QuadeLio.VelveMex()
-        Me.btnEmail = New QuadeLio.VelveMex()
-        Me.btnTwitter = New QuadeLio.VelveMex()
-        Me.btnWWW = New QuadeLio.VelveMex()
+        Me.btnGooglePlus = New UCRepositoryWrapper.DLAlphaButton()
+        Me.btnEmail = New UCRepositoryWrapper.DLAlphaButton()
+        Me.btnTwitter = New UCRepositoryWrapper.DLAlphaButton()
+        Me.btnWWW = New UCRepositoryWrapper.DLAlphaButton()
         Me.EmailToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
         Me.TwitterToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem()
         Me.EmailToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -318,10 +318,10 @@ Partial Class ContactLinks
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents btnWWW As QuadeLio.VelveMex
-    Friend WithEvents btnTwitter As QuadeLio.VelveMex
-    Friend WithEvents btnEmail As QuadeLio.VelveMex
-    Friend WithEvents btnGooglePlus As QuadeLio.VelveMex
+    Friend WithEvents btnWWW As UCRepositoryWrapper.DLAlphaButton
+    Friend WithEvents btnTwitter As UCRepositoryWrapper.DLAlphaButton
+    Friend WithEvents btnEmail As UCRepositoryWrapper.DLAlphaButton
+    Friend WithEvents btnGooglePlus As UCRepositoryWrapper.DLAlphaButton
     Friend WithEvents SendUsFeedbackThoughToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents EmailToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

@@ -1,3 +1,0 @@
-Public Class VelveMex
-    Inherits UCRepositoryWrapper.DLAlphaButton
-End Class
