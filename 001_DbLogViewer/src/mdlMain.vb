@@ -665,9 +665,9 @@ Module mdlMain
 
         With MyLogger
             .Default_Severity = GalteZa.DLLogger.LogSeverity_Enum.Success
-            .LogType = GalteZa.DLLogger.LogType_Enum.LogInDebugOutput +
-              GalteZa.DLLogger.LogType_Enum.LogInMemory +
-              GalteZa.DLLogger.LogType_Enum.LogToFile
+            .LogType = GalteZa.DLLogger.LogDataType_Enum.LogToConsole +
+              GalteZa.DLLogger.LogDataType_Enum.LogToScreen +
+              GalteZa.DLLogger.LogDataType_Enum.LogToFile
             ' The log file name is the product name with spaces removed, e.g. "My App" becomes
             ' "MyApp.log". The file size limit is 2048 KB.
             .logFilename = Replace(Application.ProductName, " ", "") + ".log"

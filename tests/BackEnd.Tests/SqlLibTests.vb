@@ -126,7 +126,7 @@ Public Class DLLoggerTests
     Public Sub WriteToLog_WithTheProgramsSetup_WritesTheFileAndTheMemoryLog()
         Dim sFile = IO.Path.Combine(IO.Path.GetTempPath(), TestDb.UniqueName("log") & ".log")
         Dim logger As New DLLogger
-        logger.LogType = DLLogger.LogType_Enum.LogInDebugOutput + DLLogger.LogType_Enum.LogInMemory + DLLogger.LogType_Enum.LogToFile
+        logger.LogType = DLLogger.LogDataType_Enum.LogToConsole + DLLogger.LogDataType_Enum.LogToScreen + DLLogger.LogDataType_Enum.LogToFile
         logger.logFilename = sFile
 
         logger.WriteToLog("disk almost full", DLLogger.LogSeverity_Enum.Warning)
@@ -143,7 +143,7 @@ Public Class DLLoggerTests
         Dim sFile = IO.Path.Combine(sDir, "app.log")
         IO.File.WriteAllText(sFile, New String("x"c, 4096))
         Dim logger As New DLLogger
-        logger.LogType = DLLogger.LogType_Enum.LogToFile
+        logger.LogType = DLLogger.LogDataType_Enum.LogToFile
         logger.logFilename = sFile
         logger.logfileMaxSizeK = 1
 

@@ -16,8 +16,8 @@ Public Class DLLogger
     Private LogDBObject As SqlLib
 
     ''' <summary>
-    ''' The lines written while LogType holds LogToScreen (the program's LogInMemory), oldest first,
-    ''' for a debug console to show.
+    ''' The lines written while LogType holds LogToScreen, oldest first, for a debug console to
+    ''' show.
     ''' </summary>
     Public ReadOnly Property MemoryLog As New List(Of String)
 
@@ -72,16 +72,6 @@ Public Class DLLogger
         Highlight = 5
         Debug = 1
         Verbose = 1
-    End Enum
-
-    ''' <summary>
-    ''' The program's names for the log targets: each is the LogDataType_Enum bit it stands for,
-    ''' so a sum of them can be assigned to LogType.
-    ''' </summary>
-    Public Enum LogType_Enum
-        LogToFile = 1
-        LogInMemory = 4
-        LogInDebugOutput = 16
     End Enum
 
     Public Enum LogDataType_Enum
