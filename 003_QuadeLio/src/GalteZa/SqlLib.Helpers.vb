@@ -550,12 +550,12 @@ Partial Public Class SqlLib
         Else
             res = (Config.sql_SearchString_Template_Basic_SQLServer)
 
-            If ObjectTypesBitwise = 1073741824 Then   '/ 2^30 - key(database)
+            If ObjectTypesBitwise = EnumDatabaseObjectInternalType.CODE_SCRIPT Then
                 '/ Remove object lookup, only filter by SqlDefText in this case
                 res = Replace(res, "so.name like '{search_string}'", "0=1")
             End If
 
-            If (ObjectTypesBitwise And 1073741824) > 0 Then   '/ 2^30 - key(database)
+            If (ObjectTypesBitwise And EnumDatabaseObjectInternalType.CODE_SCRIPT) > 0 Then
                 '/ Include SqlDefText search
                 res = Replace(res, "1=0", "sm.definition LIKE '{search_string}'")
             End If
