@@ -309,7 +309,6 @@ Partial Public Class SqlLib
     Public Function ObjectExists(sObjectName As String) As Boolean
         Dim stSQL As String = ""
         Dim result As Object = Nothing
-        Dim ReturnBoolean As Boolean
 
         ' The configured statement is expected to contain the {object_name} and {database}
         ' placeholders.
@@ -331,8 +330,7 @@ Partial Public Class SqlLib
             End If
         Catch ex As Exception
             ReportError(ex, "ObjectExists", DLLogger.LogSeverity_Enum.LogSeverity_Error)
-            ReturnBoolean = False
-            Return ReturnBoolean
+            Return False
         End Try
         If result Is Nothing Then
             Return False
